@@ -1,0 +1,3 @@
+Public Class frmImportDB
+
+End Class
