@@ -67,7 +67,7 @@ Partial Class frmAnalysis
         Me.TabControl1.Location = New System.Drawing.Point(12, 12)
         Me.TabControl1.Name = "TabControl1"
         Me.TabControl1.SelectedIndex = 0
-        Me.TabControl1.Size = New System.Drawing.Size(560, 254)
+        Me.TabControl1.Size = New System.Drawing.Size(500, 220)
         Me.TabControl1.TabIndex = 0
         '
         'TabPage1
@@ -76,7 +76,7 @@ Partial Class frmAnalysis
         Me.TabPage1.Location = New System.Drawing.Point(4, 25)
         Me.TabPage1.Name = "TabPage1"
         Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage1.Size = New System.Drawing.Size(552, 225)
+        Me.TabPage1.Size = New System.Drawing.Size(492, 191)
         Me.TabPage1.TabIndex = 0
         Me.TabPage1.Text = "ผลการตรวจสอบ (REP)"
         Me.TabPage1.UseVisualStyleBackColor = True
@@ -94,7 +94,7 @@ Partial Class frmAnalysis
         Me.DataGridView1.ReadOnly = True
         Me.DataGridView1.RowHeadersVisible = False
         Me.DataGridView1.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.DataGridView1.Size = New System.Drawing.Size(546, 219)
+        Me.DataGridView1.Size = New System.Drawing.Size(486, 185)
         Me.DataGridView1.TabIndex = 0
         '
         'TabPage2
@@ -103,7 +103,7 @@ Partial Class frmAnalysis
         Me.TabPage2.Location = New System.Drawing.Point(4, 25)
         Me.TabPage2.Name = "TabPage2"
         Me.TabPage2.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage2.Size = New System.Drawing.Size(552, 225)
+        Me.TabPage2.Size = New System.Drawing.Size(492, 191)
         Me.TabPage2.TabIndex = 1
         Me.TabPage2.Text = "ผลการตรวจสอบ (REP Add On)"
         Me.TabPage2.UseVisualStyleBackColor = True
@@ -121,7 +121,7 @@ Partial Class frmAnalysis
         Me.DataGridView2.ReadOnly = True
         Me.DataGridView2.RowHeadersVisible = False
         Me.DataGridView2.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.DataGridView2.Size = New System.Drawing.Size(546, 219)
+        Me.DataGridView2.Size = New System.Drawing.Size(486, 185)
         Me.DataGridView2.TabIndex = 0
         '
         'Label2
@@ -129,7 +129,7 @@ Partial Class frmAnalysis
         Me.Label2.AutoSize = True
         Me.Label2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.Label2.ForeColor = System.Drawing.Color.Black
-        Me.Label2.Location = New System.Drawing.Point(590, 16)
+        Me.Label2.Location = New System.Drawing.Point(680, 16)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(133, 16)
         Me.Label2.TabIndex = 1
@@ -140,9 +140,9 @@ Partial Class frmAnalysis
         Me.rbnFalse.AutoSize = True
         Me.rbnFalse.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.rbnFalse.ForeColor = System.Drawing.Color.Black
-        Me.rbnFalse.Location = New System.Drawing.Point(600, 42)
+        Me.rbnFalse.Location = New System.Drawing.Point(680, 42)
         Me.rbnFalse.Name = "rbnFalse"
-        Me.rbnFalse.Size = New System.Drawing.Size(160, 20)
+        Me.rbnFalse.Size = New System.Drawing.Size(150, 20)
         Me.rbnFalse.TabIndex = 2
         Me.rbnFalse.TabStop = True
         Me.rbnFalse.Text = "ข้อมูลที่ไม่ผ่าน (Error)"
@@ -153,9 +153,9 @@ Partial Class frmAnalysis
         Me.rbnTrue.AutoSize = True
         Me.rbnTrue.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.rbnTrue.ForeColor = System.Drawing.Color.Black
-        Me.rbnTrue.Location = New System.Drawing.Point(600, 68)
+        Me.rbnTrue.Location = New System.Drawing.Point(680, 68)
         Me.rbnTrue.Name = "rbnTrue"
-        Me.rbnTrue.Size = New System.Drawing.Size(104, 20)
+        Me.rbnTrue.Size = New System.Drawing.Size(150, 20)
         Me.rbnTrue.TabIndex = 3
         Me.rbnTrue.Text = "ข้อมูลที่ผ่าน"
         Me.rbnTrue.UseVisualStyleBackColor = True
@@ -165,9 +165,9 @@ Partial Class frmAnalysis
         Me.rbnAll.AutoSize = True
         Me.rbnAll.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.rbnAll.ForeColor = System.Drawing.Color.Black
-        Me.rbnAll.Location = New System.Drawing.Point(600, 94)
+        Me.rbnAll.Location = New System.Drawing.Point(680, 94)
         Me.rbnAll.Name = "rbnAll"
-        Me.rbnAll.Size = New System.Drawing.Size(104, 20)
+        Me.rbnAll.Size = New System.Drawing.Size(150, 20)
         Me.rbnAll.TabIndex = 4
         Me.rbnAll.Text = "ข้อมูลทั้งหมด"
         Me.rbnAll.UseVisualStyleBackColor = True
@@ -177,9 +177,9 @@ Partial Class frmAnalysis
         Me.rbnCID.AutoSize = True
         Me.rbnCID.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.rbnCID.ForeColor = System.Drawing.Color.Black
-        Me.rbnCID.Location = New System.Drawing.Point(600, 120)
+        Me.rbnCID.Location = New System.Drawing.Point(680, 120)
         Me.rbnCID.Name = "rbnCID"
-        Me.rbnCID.Size = New System.Drawing.Size(190, 20)
+        Me.rbnCID.Size = New System.Drawing.Size(150, 20)
         Me.rbnCID.TabIndex = 5
         Me.rbnCID.Text = "ข้อมูลที่ติด Error เลข CID"
         Me.rbnCID.UseVisualStyleBackColor = True
@@ -189,9 +189,9 @@ Partial Class frmAnalysis
         Me.btnUpdatePerson.Enabled = False
         Me.btnUpdatePerson.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.btnUpdatePerson.ForeColor = System.Drawing.Color.Black
-        Me.btnUpdatePerson.Location = New System.Drawing.Point(800, 14)
+        Me.btnUpdatePerson.Location = New System.Drawing.Point(520, 14)
         Me.btnUpdatePerson.Name = "btnUpdatePerson"
-        Me.btnUpdatePerson.Size = New System.Drawing.Size(188, 34)
+        Me.btnUpdatePerson.Size = New System.Drawing.Size(150, 34)
         Me.btnUpdatePerson.TabIndex = 6
         Me.btnUpdatePerson.Text = "จัดเก็บข้อมูลที่ผ่าน"
         Me.btnUpdatePerson.UseVisualStyleBackColor = True
@@ -201,9 +201,9 @@ Partial Class frmAnalysis
         Me.btnUpdateChronic.Enabled = False
         Me.btnUpdateChronic.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.btnUpdateChronic.ForeColor = System.Drawing.Color.Black
-        Me.btnUpdateChronic.Location = New System.Drawing.Point(800, 54)
+        Me.btnUpdateChronic.Location = New System.Drawing.Point(520, 54)
         Me.btnUpdateChronic.Name = "btnUpdateChronic"
-        Me.btnUpdateChronic.Size = New System.Drawing.Size(188, 34)
+        Me.btnUpdateChronic.Size = New System.Drawing.Size(150, 34)
         Me.btnUpdateChronic.TabIndex = 7
         Me.btnUpdateChronic.Text = "ส่งออกข้อมูลที่ผ่าน (zip)"
         Me.btnUpdateChronic.UseVisualStyleBackColor = True
@@ -212,9 +212,9 @@ Partial Class frmAnalysis
         '
         Me.btnXML.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.btnXML.ForeColor = System.Drawing.Color.Black
-        Me.btnXML.Location = New System.Drawing.Point(800, 94)
+        Me.btnXML.Location = New System.Drawing.Point(520, 94)
         Me.btnXML.Name = "btnXML"
-        Me.btnXML.Size = New System.Drawing.Size(188, 34)
+        Me.btnXML.Size = New System.Drawing.Size(150, 34)
         Me.btnXML.TabIndex = 8
         Me.btnXML.Text = "ส่งออกข้อมูลไม่ผ่าน (XML)"
         Me.btnXML.UseVisualStyleBackColor = True
@@ -223,9 +223,9 @@ Partial Class frmAnalysis
         '
         Me.btnReport.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.btnReport.ForeColor = System.Drawing.Color.Black
-        Me.btnReport.Location = New System.Drawing.Point(800, 134)
+        Me.btnReport.Location = New System.Drawing.Point(520, 134)
         Me.btnReport.Name = "btnReport"
-        Me.btnReport.Size = New System.Drawing.Size(188, 34)
+        Me.btnReport.Size = New System.Drawing.Size(150, 34)
         Me.btnReport.TabIndex = 9
         Me.btnReport.Text = "พิมพ์รายงานสรุป"
         Me.btnReport.UseVisualStyleBackColor = True
@@ -234,9 +234,9 @@ Partial Class frmAnalysis
         '
         Me.Label3.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.Label3.ForeColor = System.Drawing.Color.DarkRed
-        Me.Label3.Location = New System.Drawing.Point(590, 176)
+        Me.Label3.Location = New System.Drawing.Point(520, 176)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(398, 32)
+        Me.Label3.Size = New System.Drawing.Size(310, 20)
         Me.Label3.TabIndex = 10
         Me.Label3.Text = "* ปุ่มจัดเก็บข้อมูลและส่งออกข้อมูลที่ผ่าน ใช้ได้เมื่อผ่านเฉลี่ยมากกว่าร้อยละ 90"
         '
@@ -245,9 +245,9 @@ Partial Class frmAnalysis
         Me.Panel1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.Panel1.Controls.Add(Me.Label4)
         Me.Panel1.Controls.Add(Me.ProgressBar1)
-        Me.Panel1.Location = New System.Drawing.Point(590, 212)
+        Me.Panel1.Location = New System.Drawing.Point(520, 196)
         Me.Panel1.Name = "Panel1"
-        Me.Panel1.Size = New System.Drawing.Size(398, 54)
+        Me.Panel1.Size = New System.Drawing.Size(310, 40)
         Me.Panel1.TabIndex = 11
         Me.Panel1.Visible = False
         '
@@ -256,7 +256,7 @@ Partial Class frmAnalysis
         Me.Label4.AutoSize = True
         Me.Label4.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.Label4.ForeColor = System.Drawing.Color.DarkBlue
-        Me.Label4.Location = New System.Drawing.Point(6, 4)
+        Me.Label4.Location = New System.Drawing.Point(6, 2)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(0, 15)
         Me.Label4.TabIndex = 0
@@ -264,9 +264,9 @@ Partial Class frmAnalysis
         '
         'ProgressBar1
         '
-        Me.ProgressBar1.Location = New System.Drawing.Point(6, 24)
+        Me.ProgressBar1.Location = New System.Drawing.Point(6, 18)
         Me.ProgressBar1.Name = "ProgressBar1"
-        Me.ProgressBar1.Size = New System.Drawing.Size(384, 22)
+        Me.ProgressBar1.Size = New System.Drawing.Size(296, 18)
         Me.ProgressBar1.TabIndex = 1
         Me.ProgressBar1.Visible = False
         '
@@ -277,9 +277,9 @@ Partial Class frmAnalysis
         Me.GroupBox4.Controls.Add(Me.DataGridView3)
         Me.GroupBox4.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.GroupBox4.ForeColor = System.Drawing.Color.Black
-        Me.GroupBox4.Location = New System.Drawing.Point(12, 274)
+        Me.GroupBox4.Location = New System.Drawing.Point(12, 240)
         Me.GroupBox4.Name = "GroupBox4"
-        Me.GroupBox4.Size = New System.Drawing.Size(976, 414)
+        Me.GroupBox4.Size = New System.Drawing.Size(816, 250)
         Me.GroupBox4.TabIndex = 12
         Me.GroupBox4.TabStop = False
         Me.GroupBox4.Text = "รายละเอียดผลการตรวจสอบข้อมูลแฟ้ม"
@@ -297,7 +297,7 @@ Partial Class frmAnalysis
         Me.DataGridView4.ReadOnly = True
         Me.DataGridView4.RowHeadersVisible = False
         Me.DataGridView4.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.DataGridView4.Size = New System.Drawing.Size(960, 226)
+        Me.DataGridView4.Size = New System.Drawing.Size(800, 120)
         Me.DataGridView4.TabIndex = 0
         '
         'Label1
@@ -305,7 +305,7 @@ Partial Class frmAnalysis
         Me.Label1.AutoSize = True
         Me.Label1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
         Me.Label1.ForeColor = System.Drawing.Color.MediumBlue
-        Me.Label1.Location = New System.Drawing.Point(8, 253)
+        Me.Label1.Location = New System.Drawing.Point(8, 146)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(0, 16)
         Me.Label1.TabIndex = 1
@@ -317,13 +317,13 @@ Partial Class frmAnalysis
         Me.DataGridView3.AllowUserToResizeRows = False
         Me.DataGridView3.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.DataGridView3.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
-        Me.DataGridView3.Location = New System.Drawing.Point(8, 274)
+        Me.DataGridView3.Location = New System.Drawing.Point(8, 166)
         Me.DataGridView3.MultiSelect = False
         Me.DataGridView3.Name = "DataGridView3"
         Me.DataGridView3.ReadOnly = True
         Me.DataGridView3.RowHeadersVisible = False
         Me.DataGridView3.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
-        Me.DataGridView3.Size = New System.Drawing.Size(960, 132)
+        Me.DataGridView3.Size = New System.Drawing.Size(800, 76)
         Me.DataGridView3.TabIndex = 2
         '
         'PrintDocument1
@@ -342,7 +342,7 @@ Partial Class frmAnalysis
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(1000, 700)
+        Me.ClientSize = New System.Drawing.Size(840, 500)
         Me.Controls.Add(Me.GroupBox4)
         Me.Controls.Add(Me.Panel1)
         Me.Controls.Add(Me.Label3)

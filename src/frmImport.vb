@@ -85,10 +85,10 @@ Partial Public Class frmImport
         End If
 
         Dim di As New IO.DirectoryInfo(mpath_upzip)
-        ' GetFiles scans only the top level of the folder. With a three-letter extension pattern,
-        ' Windows also matches longer extensions that start with "txt", such as ".txt1". Those
-        ' names reach the final Else branch. The grid follows the order GetFiles returns.
-        Dim aryFi() As IO.FileInfo = di.GetFiles(bins)
+        ' GetFiles scans only the top level of the folder. The pattern is matched on the lower-cased
+        ' name, so PERSON.TXT is found on a case-sensitive file system as on Windows. The grid
+        ' follows the order GetFiles returns.
+        Dim aryFi() As IO.FileInfo = di.GetFiles().Where(Function(f) LCase(f.Name) Like bins).ToArray()
         Dim fi As IO.FileInfo
         ' mcount is the next grid row index, and mcount + 1 is the number shown in the first
         ' column. Every branch adds exactly one row, so mcount and rowcount stay equal.

@@ -43,15 +43,15 @@ Module TestSupport
 
         Private Sub Tick_Tick(sender As Object, e As EventArgs) Handles Tick.Tick
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                If Not f.Modal OrElse Not f.Visible Then Continue For
                 Dim name = f.GetType().Name
+                If Not f.Modal OrElse Not f.Visible Then Continue For
                 If name = "MessageBoxForm" Then
                     Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                     Seen.Add(If(field IsNot Nothing, CStr(field.GetValue(f)), f.Text))
                     Click(f, Answer)
-                ElseIf FileName IsNot Nothing AndAlso All(f).OfType(Of ComboBox).Any() Then
+                ElseIf FileName IsNot Nothing AndAlso name = "DialogForm" Then
                     Seen.Add(FileName)
-                    All(f).OfType(Of ComboBox).Last().Text = FileName
+                    All(f).OfType(Of ComboBox).First(Function(x) x.GetType() Is GetType(ComboBox) AndAlso Not x.Text.Contains("*")).Text = FileName
                     Click(f, "Open")
                 End If
             Next
@@ -103,3 +103,67 @@ Module TestSupport
     End Function
 
 End Module
+
+''' <summary>
+''' A test that runs the program's forms: every form it opened is closed at the end, and the zips
+''' and settings it made are undone by the helpers below.
+''' </summary>
+Public MustInherit Class ProgramTest
+    Implements IDisposable
+
+    Public Const Unit As String = "10999"
+    Public Const PersonHeader = "PCUCODE|CID|PID|HID|PRENAME|NAME|LNAME|HN|SEX|BIRTH|HOUSE|VILLAGE|TAMBON|AMPUR|CHANGWAT|MSTATUS|OCCUPA|RACE|NATION|RELIGION|EDUCATE|FSTATUS|FATHER|MOTHER|COUPLE|MOVEIN|DISCHAR|DDISCH|BGROUP|LABOR|VHID|TYPEAREA|D_UPDATE"
+    Public Const ServiceHeader = "PCUCODE|PID|SEQ|DATE_SERV|LOCATE|PTTYPE|INTIME|PRICE|INSTYPE|INSID|MAIN|PAY|REFERIN|REFINHOS|REFEROUT|REFOUHOS|D_UPDATE|CLINIC|SERVICE_TYPE|COST|CID"
+    Public Const DiagHeader = "PCUCODE|PID|SEQ|DATE_SERV|DIAGTYPE|DIAGCODE|D_UPDATE|CLINIC|CID"
+
+    Public Shared Function Person(pid As String, cid As String, sex As String, birth As String, Optional unitCode As String = Unit) As String
+        Return String.Join("|", {unitCode, cid, pid, "1", "001", "สมชาย", "ใจดี", pid, sex, birth, "1", "01", "01", "01", "10", "1", "000", "099", "099", "01", "01", "1", "", "", "", "", "9", "", "1", "", "", "1", "20140101120000"})
+    End Function
+
+    Public Shared Function Service(pid As String, seq As String, dateServ As String, Optional clinic As String = "00100", Optional cid As String = "3100000000010") As String
+        Return String.Join("|", {Unit, pid, seq, dateServ, "1", "1", "1", "100", "UC", "", "10999", "1", "0", "", "0", "", "20140101120000", clinic, "1", "100", cid})
+    End Function
+
+    Public Shared Function Diag(pid As String, seq As String, dateServ As String, code As String, Optional cid As String = "3100000000010") As String
+        Return String.Join("|", {Unit, pid, seq, dateServ, "1", code, "20140101120000", "00100", cid})
+    End Function
+
+    ''' <summary>Shows the main window and accepts the warning, as a user does at start.</summary>
+    Protected Sub OpenMain()
+        Forms.frmMain.Show()
+        Forms.frmWarning.Button1.PerformClick()
+    End Sub
+
+    ''' <summary>Puts unit in setup row 1 until disposed.</summary>
+    Protected Function UnitInSetup(unitCode As String) As IDisposable
+        Dim kept = Scalar("select hmain from setup where id=1")
+        Scalar("update setup set hmain=@p0 where id=1", unitCode)
+        Return New Undo(Sub() Scalar("update setup set hmain=@p0 where id=1", kept))
+    End Function
+
+    ''' <summary>Removes every staging, error and import row of a zip.</summary>
+    Protected Shared Sub DeleteImport(zipName As String)
+        For Each t In {"person", "service", "diag", "drug", "proced", "epi", "fp", "anc", "mch", "pp", "chronic", "surveil", "nutri", "death", "ncdscreen", "chronicfu", "labfu"}
+            Scalar("delete from " & t & "tmp where filename=@p0; delete from error_" & t & " where filename=@p0; delete from all_" & t & " where filename=@p0", zipName)
+        Next
+        Scalar("delete from file_import where file_name=@p0; delete from file_rec where file_name=@p0", zipName)
+    End Sub
+
+    Private Class Undo
+        Implements IDisposable
+        Private ReadOnly action As Action
+        Public Sub New(action As Action)
+            Me.action = action
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            action()
+        End Sub
+    End Class
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.MdiParent Is Nothing).ToList()
+            f.Close()
+        Next
+        Application.DoEvents()
+    End Sub
+End Class
