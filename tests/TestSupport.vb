@@ -72,6 +72,22 @@ Module TestSupport
         End Sub
     End Class
 
+    ''' <summary>The first column of every row the query returns.</summary>
+    Public Function Query(sqlText As String, ParamArray values() As Object) As List(Of String)
+        Dim rows As New List(Of String)
+        Using c = Db(), cmd As New MySqlCommand(sqlText, c)
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    rows.Add(r(0).ToString())
+                End While
+            End Using
+        End Using
+        Return rows
+    End Function
+
     Public Function Db() As MySqlConnection
         Dim c As New MySqlConnection("Data Source=127.0.0.1;user id=oppp;password=oppp;port=3306;charset=tis620;database=oppp_db57")
         c.Open()
@@ -116,16 +132,48 @@ Public MustInherit Class ProgramTest
     Public Const ServiceHeader = "PCUCODE|PID|SEQ|DATE_SERV|LOCATE|PTTYPE|INTIME|PRICE|INSTYPE|INSID|MAIN|PAY|REFERIN|REFINHOS|REFEROUT|REFOUHOS|D_UPDATE|CLINIC|SERVICE_TYPE|COST|CID"
     Public Const DiagHeader = "PCUCODE|PID|SEQ|DATE_SERV|DIAGTYPE|DIAGCODE|D_UPDATE|CLINIC|CID"
 
-    Public Shared Function Person(pid As String, cid As String, sex As String, birth As String, Optional unitCode As String = Unit) As String
-        Return String.Join("|", {unitCode, cid, pid, "1", "001", "สมชาย", "ใจดี", pid, sex, birth, "1", "01", "01", "01", "10", "1", "000", "099", "099", "01", "01", "1", "", "", "", "", "9", "", "1", "", "", "1", "20140101120000"})
+    Public Const AncHeader = "PCUCODE|PID|SEQ|DATE_SERV|APLACE|GRAVIDA|ANCNO|GA|ANCRES|D_UPDATE|CID"
+    ''' <summary>A CID that passes ChkCID.</summary>
+    Public Const GoodCid = "3100000000012"
+
+    Public Shared Function Person(pid As String, cid As String, sex As String, birth As String, Optional unitCode As String = Unit, Optional nation As String = "T99") As String
+        Return String.Join("|", {unitCode, cid, pid, "1", "001", "สมชาย", "ใจดี", pid, sex, birth, "1", "01", "01", "01", "10", "1", "T00", "099", nation, "T1", "T1", "1", "", "", "", "", "9", "", "1", "", "", "1", "20140101120000"})
     End Function
 
-    Public Shared Function Service(pid As String, seq As String, dateServ As String, Optional clinic As String = "00100", Optional cid As String = "3100000000010") As String
-        Return String.Join("|", {Unit, pid, seq, dateServ, "1", "1", "1", "100", "UC", "", "10999", "1", "0", "", "0", "", "20140101120000", clinic, "1", "100", cid})
+    Public Shared Function Service(pid As String, seq As String, dateServ As String, Optional clinic As String = "T0100", Optional referin As String = "0") As String
+        Return String.Join("|", {Unit, pid, seq, dateServ, "1", "1", "1", "100", "UC", "", "10999", "1", referin, "99999", "0", "", "20140101120000", clinic, "1", "100", GoodCid})
     End Function
 
-    Public Shared Function Diag(pid As String, seq As String, dateServ As String, code As String, Optional cid As String = "3100000000010") As String
-        Return String.Join("|", {Unit, pid, seq, dateServ, "1", code, "20140101120000", "00100", cid})
+    Public Shared Function Diag(pid As String, seq As String, dateServ As String, code As String) As String
+        Return String.Join("|", {Unit, pid, seq, dateServ, "1", code, "20140101120000", "T0100", GoodCid})
+    End Function
+
+    Public Shared Function Anc(pid As String, seq As String, dateServ As String) As String
+        Return String.Join("|", {Unit, pid, seq, dateServ, Unit, "1", "1", "20", "1", "20140101120000", GoodCid})
+    End Function
+
+    ''' <summary>The reference rows the records above name, until disposed.</summary>
+    Protected Function ReferenceRows() As IDisposable
+        Dim rows = {"nation|nation_id|T99", "religion|religion_id|T1", "occupation|occupa_id|T00", "education|educate_id|T1", "clinic|clinic_id|T0100", "icd10|code|TJ00"}
+        For Each r In rows.Select(Function(x) x.Split("|"c))
+            Scalar("insert ignore into " & r(0) & "(" & r(1) & ") values(@p0)", r(2))
+        Next
+        Return New Undo(Sub()
+                            For Each r In rows.Select(Function(x) x.Split("|"c))
+                                Scalar("delete from " & r(0) & " where " & r(1) & "=@p0", r(2))
+                            Next
+                        End Sub)
+    End Function
+
+    ''' <summary>Import > Browse on zip, then Check, as a user does; the analysis screen opens.</summary>
+    Protected Function ImportAndCheck(zip As String) As String
+        If Not Forms.frmMain.Visible Then OpenMain()
+        Forms.frmMain.นำขอมลเขาToolStripMenuItem.PerformClick()
+        Using New DialogAnswerer(fileName:=zip)
+            Forms.frmImport.btnBrowse.PerformClick()
+        End Using
+        Forms.frmImport.btCheck.PerformClick()
+        Return Path.GetFileName(zip)
     End Function
 
     ''' <summary>Shows the main window and accepts the warning, as a user does at start.</summary>

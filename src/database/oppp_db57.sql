@@ -932,3 +932,39 @@ CREATE TABLE IF NOT EXISTS all_labfu (
   filename varchar(50) NOT NULL DEFAULT '',
   KEY filename (filename)
 ) DEFAULT CHARSET=tis620;
+
+-- Error codes that ModuleImport.RunProgress writes: CID CHECK, the refer codes, and <word><nn>
+-- for each kind of fault (nn = 02 with or without the service period) each record type has.
+SET NAMES utf8;
+INSERT IGNORE INTO error_code (err_code, err_detail, err_solve) VALUES
+  ('CID CHECK', 'เลขประจำตัวประชาชน (CID) ไม่ถูกต้องตามหลักการคำนวณเลขหลักสุดท้าย', 'แก้ไขเลขประจำตัวประชาชน 13 หลักให้ถูกต้อง'),
+  ('RF01', 'รับส่งต่อ (REFERIN = 1) แต่รหัสสถานพยาบาลที่ส่งมา (REFINHOS) ไม่มีในตารางสถานพยาบาล', 'แก้ไข REFINHOS ให้เป็นรหัสสถานพยาบาลที่ถูกต้อง'),
+  ('RF02', 'ส่งต่อ (REFEROUT = 1) แต่รหัสสถานพยาบาลที่ส่งต่อ (REFOUHOS) ไม่มีในตารางสถานพยาบาล', 'แก้ไข REFOUHOS ให้เป็นรหัสสถานพยาบาลที่ถูกต้อง');
+INSERT IGNORE INTO error_code (err_code, err_detail, err_solve)
+SELECT CONCAT(w.word, LEFT(k.nn, 2)), REPLACE(REPLACE(k.detail, '{d}', w.d), '{r}', w.r), k.solve
+FROM (SELECT 'PE' word, '01,02d,04,05' nns, 'BIRTH' d, 'NATION, RELIGION, OCCUPA หรือ EDUCATE' r
+  UNION ALL SELECT 'SE', '01,02s,03,04,05,07', 'DATE_SERV', 'CLINIC'
+  UNION ALL SELECT 'DX', '01,02s,03,04,05,07', 'DATE_SERV', 'DIAGCODE'
+  UNION ALL SELECT 'RX', '01,02s,03,04,05,07', 'DATE_SERV', 'DIDSTD'
+  UNION ALL SELECT 'PX', '01,02s,03,04,05,07', 'DATE_SERV', 'PROCED'
+  UNION ALL SELECT 'EP', '01,02s,03,04,05,07', 'DATE_SERV', 'VCCTYPE'
+  UNION ALL SELECT 'FP', '01,02s,03,05,06,07', 'DATE_SERV', ''
+  UNION ALL SELECT 'ANC', '01,02s,03,05,06,07', 'DATE_SERV', ''
+  UNION ALL SELECT 'MCH', '01,03,05,06', '', ''
+  UNION ALL SELECT 'PP', '01,03,05', '', ''
+  UNION ALL SELECT 'CHRONIC', '01,02d,03,04,05', 'DATEDX', 'CHRONIC'
+  UNION ALL SELECT 'SURVEIL', '01,02s,03,04,05,07', 'DATE_SERV', 'CODE506'
+  UNION ALL SELECT 'NUTRI', '01,02s,03,05,07', 'DATE_SERV', ''
+  UNION ALL SELECT 'DEATH', '01,02d,03,04,05', 'DDEATH', 'CDEATH'
+  UNION ALL SELECT 'NCDSCREEN', '01,02s,03,05,07', 'DATE_EXAM', ''
+  UNION ALL SELECT 'CHRONICFU', '01,02s,03,05,07', 'DATE_SERV', ''
+  UNION ALL SELECT 'LABFU', '01,02s,03,05,07', 'DATE_SERV', '') w
+JOIN (SELECT '01' nn, 'รหัสหน่วยบริการ (PCUCODE) ไม่ใช่รหัสหน่วยบริการที่ใช้งาน (ตามชื่อไฟล์ zip)' detail, 'แก้ไข PCUCODE ให้เป็นรหัสหน่วยบริการของตนเอง' solve
+  UNION ALL SELECT '02d', 'วันที่ {d} ไม่ถูกต้อง', 'แก้ไขวันที่ให้เป็นวันที่จริงในรูปแบบ ปปปปดดวว (ปี ค.ศ.)'
+  UNION ALL SELECT '02s', 'วันที่ {d} ไม่ถูกต้อง หรืออยู่นอกช่วง 1 ก.ค. 2556 - 30 มิ.ย. 2557', 'แก้ไขวันที่ให้เป็นรูปแบบ ปปปปดดวว (ปี ค.ศ.) และอยู่ในช่วง 20130701 - 20140630'
+  UNION ALL SELECT '03', 'ไม่พบ PID ในแฟ้ม PERSON ของไฟล์เดียวกัน', 'เพิ่มข้อมูลบุคคลในแฟ้ม PERSON หรือแก้ไข PID ให้ตรงกัน'
+  UNION ALL SELECT '04', 'รหัส {r} ไม่มีในตารางอ้างอิง', 'แก้ไขรหัสให้ตรงกับตารางอ้างอิง (เมนูตารางที่เกี่ยวข้อง)'
+  UNION ALL SELECT '05', 'ข้อมูลซ้ำกับข้อมูลที่จัดเก็บลงฐานข้อมูลแล้วจากไฟล์อื่น', 'ตรวจสอบและลบข้อมูลที่ซ้ำ'
+  UNION ALL SELECT '06', 'เพศในแฟ้ม PERSON ไม่ใช่หญิง (SEX ไม่ใช่ 2)', 'ตรวจสอบเพศในแฟ้ม PERSON หรือ PID ของผู้รับบริการ'
+  UNION ALL SELECT '07', 'วันที่รับบริการอยู่ก่อนวันเกิดในแฟ้ม PERSON (อายุติดลบ)', 'ตรวจสอบวันเกิด (BIRTH) ในแฟ้ม PERSON หรือวันที่รับบริการ') k
+ON FIND_IN_SET(k.nn, w.nns);
