@@ -28,15 +28,17 @@ Public Class StartImportTests
             Forms.frmMain.MySQLToolStripMenuItem.PerformClick()
             Dim f = Forms.frmMySQLSetup
             Assert.Equal("", f.txtIP.Text)
-            f.txtIP.Text = "127.0.0.1" : f.txtDbname.Text = "oppp_db57" : f.txtUser.Text = "oppp" : f.txtPass.Text = "oppp" : f.txtPort.Text = "3306"
+            Dim line = kept.Split({vbCr, vbLf}, StringSplitOptions.None)(0).TrimStart(ChrW(&HFEFF))
+            Dim v = line.Split("|"c)
+            f.txtIP.Text = v(0) : f.txtDbname.Text = v(1) : f.txtUser.Text = v(2) : f.txtPass.Text = v(3) : f.txtPort.Text = v(4)
             Using answer As New DialogAnswerer()
                 f.btnSave.PerformClick()
-                Assert.Equal("127.0.0.1|oppp_db57|oppp|oppp|3306", IO.File.ReadAllLines(file)(0).TrimStart(ChrW(&HFEFF)))
+                Assert.Equal(line, IO.File.ReadAllLines(file)(0).TrimStart(ChrW(&HFEFF)))
                 Assert.True(Module1.ConnectMysql())
                 Assert.Equal("oppp_db57", New MySql.Data.MySqlClient.MySqlCommand("select database()", Module1.conn).ExecuteScalar())
                 f.txtPort.Text = "1"
                 f.btnTest.PerformClick()
-                f.txtPort.Text = "3306"
+                f.txtPort.Text = v(4)
                 f.btnTest.PerformClick()
                 Assert.StartsWith("ไม่สามารถเชื่อมต่อ", answer.Seen(1))
                 Assert.StartsWith("สามารถเชื่อมต่อ", answer.Seen(2))

@@ -89,7 +89,8 @@ Module TestSupport
     End Function
 
     Public Function Db() As MySqlConnection
-        Dim c As New MySqlConnection("Data Source=127.0.0.1;user id=oppp;password=oppp;port=3306;charset=tis620;database=oppp_db57")
+        Dim f = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "mysql_connect.txt"))(0).TrimStart(ChrW(&HFEFF)).Split("|"c)
+        Dim c As New MySqlConnection("Data Source=" & f(0) & ";database=" & f(1) & ";user id=" & f(2) & ";password=" & f(3) & ";port=" & f(4) & ";charset=tis620")
         c.Open()
         Return c
     End Function
