@@ -54,7 +54,7 @@ Partial Class frmImport
         Me.btnBrowse.ForeColor = System.Drawing.Color.Black
         Me.btnBrowse.Location = New System.Drawing.Point(608, 12)
         Me.btnBrowse.Name = "btnBrowse"
-        Me.btnBrowse.Size = New System.Drawing.Size(120, 26)
+        Me.btnBrowse.Size = New System.Drawing.Size(120, 30)
         Me.btnBrowse.TabIndex = 1
         Me.btnBrowse.Text = "เลือกไฟล์"
         Me.btnBrowse.UseVisualStyleBackColor = True
