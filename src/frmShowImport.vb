@@ -40,7 +40,7 @@ Public Class frmShowImport
         mpath_import = My.Application.Info.DirectoryPath & "\" & Mid(strx, 1, Len(strx) - 4)
 
         Dim Dir As New System.IO.DirectoryInfo(InputPath)
-        Dim Files As System.IO.FileInfo() = Dir.GetFiles(filter)
+        Dim Files As System.IO.FileInfo() = Dir.GetFiles().Where(Function(f) LCase(f.Name) Like filter).ToArray()
 
 
         Dim i As Integer = 0
