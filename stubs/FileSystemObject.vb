@@ -8,7 +8,8 @@ Imports System.Runtime.InteropServices
 Public Class FileSystemObject
 
     Public Function OpenTextFile(ByVal path As String, ByVal mode As Integer) As TextStream
-        Return New TextStream(New IO.StreamReader(path, TextStream.CodePage))
+        ' Shared for writing: ReplaceString recreates the file before it closes this stream.
+        Return New TextStream(New IO.StreamReader(New IO.FileStream(path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite), TextStream.CodePage))
     End Function
 
     Public Function CreateTextFile(ByVal path As String, ByVal overwrite As Boolean) As TextStream

@@ -25,19 +25,21 @@ Module TestSupport
 
     ''' <summary>
     ''' Answers every modal box that opens while it lives: clicks the button whose caption holds
-    ''' answer (a message box's "Yes"/"OK", a file dialog's file name then "Open"), and keeps the
-    ''' boxes' texts in Seen.
+    ''' answer (a message box's "Yes"/"OK", a file dialog's file name then "Open", a folder dialog's
+    ''' Folder picked in its tree then "OK"), and keeps the boxes' texts in Seen.
     ''' </summary>
     Public Class DialogAnswerer
         Implements IDisposable
         Public ReadOnly Seen As New List(Of String)
         Public Answer As String
         Public FileName As String
+        Public Folder As String
         Private WithEvents Tick As New Timer With {.Interval = 100}
 
-        Public Sub New(Optional answer As String = "OK", Optional fileName As String = Nothing)
+        Public Sub New(Optional answer As String = "OK", Optional fileName As String = Nothing, Optional folder As String = Nothing)
             Me.Answer = answer
             Me.FileName = fileName
+            Me.Folder = folder
             Tick.Start()
         End Sub
 
@@ -53,9 +55,28 @@ Module TestSupport
                     Seen.Add(FileName)
                     All(f).OfType(Of ComboBox).First(Function(x) x.GetType() Is GetType(ComboBox) AndAlso Not x.Text.Contains("*")).Text = FileName
                     Click(f, "Open")
+                ElseIf Folder IsNot Nothing AndAlso name = "DialogForm" Then
+                    Seen.Add(Folder)
+                    Dim tree = All(f).OfType(Of TreeView).First()
+                    tree.SelectedNode = FindFolder(tree.Nodes)
+                    Click(f, "OK")
                 End If
             Next
         End Sub
+
+        ''' <summary>Opens the tree down to Folder as a user does (Desktop, My Computer, /, ...); its node.</summary>
+        Private Function FindFolder(nodes As TreeNodeCollection) As TreeNode
+            For Each n As TreeNode In nodes
+                Dim tag = CStr(n.Tag)
+                If tag = Folder Then Return n
+                If tag.Contains("://") OrElse Folder.StartsWith(tag.TrimEnd("/"c) & "/") Then
+                    n.Expand()
+                    Dim hit = FindFolder(n.Nodes)
+                    If hit IsNot Nothing Then Return hit
+                End If
+            Next
+            Return Nothing
+        End Function
 
         Private Shared Function All(c As Control) As IEnumerable(Of Control)
             Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(All(x)))

@@ -1,0 +1,112 @@
+Imports Ionic.Zip
+Imports System.Xml.Linq
+
+''' <summary>Analysis > store, export (zip) and XML export of a checked zip, run as the buttons run them.</summary>
+<Collection("program")>
+Public Class StoreExportTests
+    Inherits ProgramTest
+
+    ''' <summary>
+    ''' PERSON 1-10 pass, 11 has only CID CHECK, 12 fails (PE04); the ANC of 1 passes. Pass rates
+    ''' 91.67 and 100 average above 90, so store and export are enabled.
+    ''' </summary>
+    Private Shared ReadOnly Persons As String() = Enumerable.Range(1, 12).Select(Function(i) Person(CStr(i), If(i = 11, "3100000000013", GoodCid), "2", "19800101", nation:=If(i = 12, "XXX", "T99"))).ToArray()
+
+    Private Shared Function PassingZip(stamp As String) As String
+        Return MakeZip(Unit, stamp, New Dictionary(Of String, String) From {
+            {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader}.Concat(Persons))},
+            {"ANC.TXT", AncHeader & vbCrLf & Anc("1", "1", "20140105")}})
+    End Function
+
+    ''' <summary>Clicks an analysis button that asks for a folder, answering with a new one; its entries.</summary>
+    Private Shared Function ExportTo(button As Button, folder As String) As String()
+        Directory.CreateDirectory(folder)
+        Using answer As New DialogAnswerer(folder:=folder)
+            button.PerformClick()
+            Assert.Equal(2, answer.Seen.Count)
+        End Using
+        Return Directory.GetFileSystemEntries(folder)
+    End Function
+
+    ''' <summary>Every file in the zip by its name, read in code page 874.</summary>
+    Private Shared Function Entries(zip As String) As Dictionary(Of String, String)
+        Using z = ZipFile.Read(zip)
+            Return z.Entries.Where(Function(e) Not e.IsDirectory).ToDictionary(Function(e) e.FileName,
+                Function(e) New StreamReader(e.OpenReader(), Text.Encoding.GetEncoding(874)).ReadToEnd())
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Store_CopiesPassedAndCidOnlyRecordsToAllTables_RecordsTheZipInFileRec()
+        Dim zip = PassingZip("20140303120000")
+        Dim zipName = Path.GetFileName(zip)
+        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
+            Try
+                ImportAndCheck(zip)
+                Dim analysis = Forms.frmAnalysis
+                Assert.True(analysis.btnUpdatePerson.Enabled)
+                analysis.btnUpdatePerson.PerformClick()
+                Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
+                Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
+                Assert.Equal(1L, Scalar("select count(*) from file_rec where file_name=@p0", zipName))
+                Assert.False(analysis.btnUpdatePerson.Enabled)
+            Finally
+                DeleteImport(zipName)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Export_ZipsOneTxtPerTypeWithItsHeaderAndOnlyThePassedRecords()
+        Dim zip = PassingZip("20140303120001")
+        Dim zipName = Path.GetFileName(zip)
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
+            Try
+                ImportAndCheck(zip)
+                Dim made = ExportTo(Forms.frmAnalysis.btnUpdateChronic, folder).Single()
+                Dim name = Path.GetFileNameWithoutExtension(made)
+                Assert.Matches("^F21_10999_\d{14}\.zip$", Path.GetFileName(made))
+                Dim files = Entries(made)
+                Assert.Equal({name & "/anc.txt", name & "/person.txt"}, files.Keys.OrderBy(Function(k) k))
+                Dim lines = Function(file As String) files(name & "/" & file).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                Assert.Equal(PersonHeader, lines("person.txt")(0), ignoreCase:=True)
+                Assert.Equal(Persons.Take(11), lines("person.txt").Skip(1))
+                Assert.Equal(AncHeader, lines("anc.txt")(0), ignoreCase:=True)
+                Assert.Equal({Anc("1", "1", "20140105")}, lines("anc.txt").Skip(1))
+            Finally
+                DeleteImport(zipName)
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XmlExport_ZipsTheFailedRecordsWithTheirCodes_WithoutApostrophes()
+        Dim zip = MakeZip(Unit, "20140303120002", New Dictionary(Of String, String) From {
+            {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader, Persons(0), Persons(10), Persons(11)})},
+            {"SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader,
+                Service("1", "1", "20140105"), Service("1", "2", "20120101"), Service("1", "3", "20140105", clinic:="Z'Z")})},
+            {"DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00")}})
+        Dim zipName = Path.GetFileName(zip)
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
+            Try
+                ImportAndCheck(zip)
+                Dim made = ExportTo(Forms.frmAnalysis.btnXML, folder).Single()
+                Assert.Matches("^rep_f21_\d{14}\.zip$", Path.GetFileName(made))
+                Dim files = Entries(made)
+                Assert.Contains("template/optemplate.xsl", files.Keys)
+                Dim rows = Function(file As String, cols As String()) XDocument.Parse(files(file)).Root.Elements("ROW").
+                    Select(Function(r) String.Join(" ", cols.Select(Function(c) r.Element(c).Value))).OrderBy(Function(x) x)
+                Assert.Equal({"1 2 T0100 SE02,", "1 3 ZZ SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
+                Assert.Equal({"12 10999 PE04,"}, rows("person.xml", {"PID", "PCUCODE", "CODE_ID"}))
+                Assert.DoesNotContain("'", files("op.xml") & files("person.xml"))
+            Finally
+                DeleteImport(zipName)
+                If Directory.Exists(folder) Then Directory.Delete(folder, True)
+            End Try
+        End Using
+    End Sub
+
+End Class
