@@ -39,46 +39,37 @@ Public Class StoreExportTests
     <Fact>
     Public Sub Store_CopiesPassedAndCidOnlyRecordsToAllTables_RecordsTheZipInFileRec()
         Dim zip = PassingZip("20140303120000")
-        Dim zipName = Path.GetFileName(zip)
-        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
-            Try
-                ImportAndCheck(zip)
-                Dim analysis = Forms.frmAnalysis
-                Assert.True(analysis.btnUpdatePerson.Enabled)
-                analysis.btnUpdatePerson.PerformClick()
-                Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
-                Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
-                Assert.Equal(1L, Scalar("select count(*) from file_rec where file_name=@p0", zipName))
-                Assert.False(analysis.btnUpdatePerson.Enabled)
-            Finally
-                DeleteImport(zipName)
-            End Try
-        End Using
+        Checked(zip, Sub(zipName)
+                         Dim analysis = Forms.frmAnalysis
+                         Assert.True(analysis.btnUpdatePerson.Enabled)
+                         analysis.btnUpdatePerson.PerformClick()
+                         Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
+                         Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
+                         Assert.Equal(1L, Scalar("select count(*) from file_rec where file_name=@p0", zipName))
+                         Assert.False(analysis.btnUpdatePerson.Enabled)
+                     End Sub)
     End Sub
 
     <Fact>
     Public Sub Export_ZipsOneTxtPerTypeWithItsHeaderAndOnlyThePassedRecords()
         Dim zip = PassingZip("20140303120001")
-        Dim zipName = Path.GetFileName(zip)
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
-            Try
-                ImportAndCheck(zip)
-                Dim made = ExportTo(Forms.frmAnalysis.btnUpdateChronic, folder).Single()
-                Dim name = Path.GetFileNameWithoutExtension(made)
-                Assert.Matches("^F21_10999_\d{14}\.zip$", Path.GetFileName(made))
-                Dim files = Entries(made)
-                Assert.Equal({name & "/anc.txt", name & "/person.txt"}, files.Keys.OrderBy(Function(k) k))
-                Dim lines = Function(file As String) files(name & "/" & file).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-                Assert.Equal(PersonHeader, lines("person.txt")(0), ignoreCase:=True)
-                Assert.Equal(Persons.Take(11), lines("person.txt").Skip(1))
-                Assert.Equal(AncHeader, lines("anc.txt")(0), ignoreCase:=True)
-                Assert.Equal({Anc("1", "1", "20140105")}, lines("anc.txt").Skip(1))
-            Finally
-                DeleteImport(zipName)
-                If Directory.Exists(folder) Then Directory.Delete(folder, True)
-            End Try
-        End Using
+        Checked(zip, Sub(zipName)
+                         Try
+                             Dim made = ExportTo(Forms.frmAnalysis.btnUpdateChronic, folder).Single()
+                             Dim name = Path.GetFileNameWithoutExtension(made)
+                             Assert.Matches("^F21_10999_\d{14}\.zip$", Path.GetFileName(made))
+                             Dim files = Entries(made)
+                             Assert.Equal({name & "/anc.txt", name & "/person.txt"}, files.Keys.OrderBy(Function(k) k))
+                             Dim lines = Function(file As String) files(name & "/" & file).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                             Assert.Equal(PersonHeader, lines("person.txt")(0), ignoreCase:=True)
+                             Assert.Equal(Persons.Take(11), lines("person.txt").Skip(1))
+                             Assert.Equal(AncHeader, lines("anc.txt")(0), ignoreCase:=True)
+                             Assert.Equal({Anc("1", "1", "20140105")}, lines("anc.txt").Skip(1))
+                         Finally
+                             If Directory.Exists(folder) Then Directory.Delete(folder, True)
+                         End Try
+                     End Sub)
     End Sub
 
     <Fact>
@@ -88,25 +79,22 @@ Public Class StoreExportTests
             {"SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader,
                 Service("1", "1", "20140105"), Service("1", "2", "20120101"), Service("1", "3", "20140105", clinic:="Z'Z")})},
             {"DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00")}})
-        Dim zipName = Path.GetFileName(zip)
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
-            Try
-                ImportAndCheck(zip)
-                Dim made = ExportTo(Forms.frmAnalysis.btnXML, folder).Single()
-                Assert.Matches("^rep_f21_\d{14}\.zip$", Path.GetFileName(made))
-                Dim files = Entries(made)
-                Assert.Contains("template/optemplate.xsl", files.Keys)
-                Dim rows = Function(file As String, cols As String()) XDocument.Parse(files(file)).Root.Elements("ROW").
-                    Select(Function(r) String.Join(" ", cols.Select(Function(c) r.Element(c).Value))).OrderBy(Function(x) x)
-                Assert.Equal({"1 2 T0100 SE02,", "1 3 ZZ SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
-                Assert.Equal({"12 10999 PE04,"}, rows("person.xml", {"PID", "PCUCODE", "CODE_ID"}))
-                Assert.DoesNotContain("'", files("op.xml") & files("person.xml"))
-            Finally
-                DeleteImport(zipName)
-                If Directory.Exists(folder) Then Directory.Delete(folder, True)
-            End Try
-        End Using
+        Checked(zip, Sub(zipName)
+                         Try
+                             Dim made = ExportTo(Forms.frmAnalysis.btnXML, folder).Single()
+                             Assert.Matches("^rep_f21_\d{14}\.zip$", Path.GetFileName(made))
+                             Dim files = Entries(made)
+                             Assert.Contains("template/optemplate.xsl", files.Keys)
+                             Dim rows = Function(file As String, cols As String()) XDocument.Parse(files(file)).Root.Elements("ROW").
+                                 Select(Function(r) String.Join(" ", cols.Select(Function(c) r.Element(c).Value))).OrderBy(Function(x) x)
+                             Assert.Equal({"1 2 T0100 SE02,", "1 3 ZZ SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
+                             Assert.Equal({"12 10999 PE04,"}, rows("person.xml", {"PID", "PCUCODE", "CODE_ID"}))
+                             Assert.DoesNotContain("'", files("op.xml") & files("person.xml"))
+                         Finally
+                             If Directory.Exists(folder) Then Directory.Delete(folder, True)
+                         End Try
+                     End Sub)
     End Sub
 
 End Class

@@ -211,6 +211,22 @@ Public MustInherit Class ProgramTest
         Return New Undo(Sub() Scalar("update setup set hmain=@p0 where id=1", kept))
     End Function
 
+    ''' <summary>
+    ''' Runs body on the name of zip once it is imported and checked with the test unit in setup and
+    ''' the reference rows in place; then removes the zip's rows.
+    ''' </summary>
+    Protected Sub Checked(zip As String, body As Action(Of String))
+        Dim zipName = Path.GetFileName(zip)
+        Using setup = UnitInSetup(Unit), refs = ReferenceRows()
+            Try
+                ImportAndCheck(zip)
+                body(zipName)
+            Finally
+                DeleteImport(zipName)
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>Removes every staging, error and import row of a zip.</summary>
     Protected Shared Sub DeleteImport(zipName As String)
         For Each t In {"person", "service", "diag", "drug", "proced", "epi", "fp", "anc", "mch", "pp", "chronic", "surveil", "nutri", "death", "ncdscreen", "chronicfu", "labfu"}
