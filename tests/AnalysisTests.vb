@@ -53,8 +53,7 @@ Public Class AnalysisTests
                          Next
                          a.Close()
 
-                         Dim tables = {"person", "service", "diag", "drug", "proced", "epi", "fp", "anc", "mch", "pp", "chronic", "surveil", "nutri", "death", "ncdscreen", "chronicfu", "labfu"}
-                         Dim left = Function() tables.Sum(Function(t) CLng(Scalar("select (select count(*) from " & t & "tmp where filename=@p0) + (select count(*) from error_" & t & " where filename=@p0)", zipName))) + CLng(Scalar("select count(*) from file_import where file_name=@p0", zipName))
+                         Dim left = Function() RecordTypes.Sum(Function(t) CLng(Scalar("select (select count(*) from " & t & "tmp where filename=@p0) + (select count(*) from error_" & t & " where filename=@p0)", zipName))) + CLng(Scalar("select count(*) from file_import where file_name=@p0", zipName))
                          Assert.Equal(8L + 5 + 1, left()) ' staging, error and file_import rows
                          Forms.frmMain.ตรวจสอบขอมลOPToolStripMenuItem.PerformClick()
                          results = Forms.frmShowImport

@@ -103,7 +103,7 @@ Public Class MenuTests
 
     <Fact>
     Public Sub ManageImported_ListsFileRec_DetailCountsPerType_DeleteEmptiesEveryAllTable()
-        Dim types = {"anc", "chronic", "chronicfu", "death", "diag", "drug", "epi", "fp", "labfu", "mch", "ncdscreen", "nutri", "person", "pp", "proced", "service", "surveil"}
+        Dim types = RecordTypes.OrderBy(Function(t) t).ToArray()
         Dim zipName = "F21_" & Unit & "_20140303120000.zip", other = "F21_" & Unit & "_20140303130000.zip"
         Try
             Scalar("insert into file_rec values(@p0,'03/03/2014'),(@p1,'04/03/2014'); insert into all_person(filename) values(@p0),(@p1)", zipName, other)

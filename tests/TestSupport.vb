@@ -96,10 +96,7 @@ Module TestSupport
     ''' <summary>The first column of every row the query returns.</summary>
     Public Function Query(sqlText As String, ParamArray values() As Object) As List(Of String)
         Dim rows As New List(Of String)
-        Using c = Db(), cmd As New MySqlCommand(sqlText, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
+        Using c = Db(), cmd = Command(c, sqlText, values)
             Using r = cmd.ExecuteReader()
                 While r.Read()
                     rows.Add(r(0).ToString())
@@ -116,11 +113,17 @@ Module TestSupport
         Return c
     End Function
 
+    ''' <summary>sqlText on c, with values as @p0, @p1, ...</summary>
+    Private Function Command(c As MySqlConnection, sqlText As String, values() As Object) As MySqlCommand
+        Dim cmd As New MySqlCommand(sqlText, c)
+        For i = 0 To values.Length - 1
+            cmd.Parameters.AddWithValue("@p" & i, values(i))
+        Next
+        Return cmd
+    End Function
+
     Public Function Scalar(sqlText As String, ParamArray values() As Object) As Object
-        Using c = Db(), cmd As New MySqlCommand(sqlText, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
+        Using c = Db(), cmd = Command(c, sqlText, values)
             Return cmd.ExecuteScalar()
         End Using
     End Function
@@ -150,6 +153,8 @@ Public MustInherit Class ProgramTest
     Implements IDisposable
 
     Public Const Unit As String = "10999"
+    ''' <summary>The 17 record types, in the order the program loads them.</summary>
+    Public Shared ReadOnly RecordTypes As String() = {"person", "service", "diag", "drug", "proced", "epi", "fp", "anc", "mch", "pp", "chronic", "surveil", "nutri", "death", "ncdscreen", "chronicfu", "labfu"}
     Public Const PersonHeader = "PCUCODE|CID|PID|HID|PRENAME|NAME|LNAME|HN|SEX|BIRTH|HOUSE|VILLAGE|TAMBON|AMPUR|CHANGWAT|MSTATUS|OCCUPA|RACE|NATION|RELIGION|EDUCATE|FSTATUS|FATHER|MOTHER|COUPLE|MOVEIN|DISCHAR|DDISCH|BGROUP|LABOR|VHID|TYPEAREA|D_UPDATE"
     Public Const ServiceHeader = "PCUCODE|PID|SEQ|DATE_SERV|LOCATE|PTTYPE|INTIME|PRICE|INSTYPE|INSID|MAIN|PAY|REFERIN|REFINHOS|REFEROUT|REFOUHOS|D_UPDATE|CLINIC|SERVICE_TYPE|COST|CID"
     Public Const DiagHeader = "PCUCODE|PID|SEQ|DATE_SERV|DIAGTYPE|DIAGCODE|D_UPDATE|CLINIC|CID"
@@ -188,15 +193,14 @@ Public MustInherit Class ProgramTest
     End Function
 
     ''' <summary>Import > Browse on zip, then Check, as a user does; the analysis screen opens.</summary>
-    Protected Function ImportAndCheck(zip As String) As String
+    Protected Sub ImportAndCheck(zip As String)
         If Not Forms.frmMain.Visible Then OpenMain()
         Forms.frmMain.นำขอมลเขาToolStripMenuItem.PerformClick()
         Using New DialogAnswerer(fileName:=zip)
             Forms.frmImport.btnBrowse.PerformClick()
         End Using
         Forms.frmImport.btCheck.PerformClick()
-        Return Path.GetFileName(zip)
-    End Function
+    End Sub
 
     ''' <summary>Shows the main window and accepts the warning, as a user does at start.</summary>
     Protected Sub OpenMain()
@@ -229,7 +233,7 @@ Public MustInherit Class ProgramTest
 
     ''' <summary>Removes every staging, error and import row of a zip.</summary>
     Protected Shared Sub DeleteImport(zipName As String)
-        For Each t In {"person", "service", "diag", "drug", "proced", "epi", "fp", "anc", "mch", "pp", "chronic", "surveil", "nutri", "death", "ncdscreen", "chronicfu", "labfu"}
+        For Each t In RecordTypes
             Scalar("delete from " & t & "tmp where filename=@p0; delete from error_" & t & " where filename=@p0; delete from all_" & t & " where filename=@p0", zipName)
         Next
         Scalar("delete from file_import where file_name=@p0; delete from file_rec where file_name=@p0", zipName)
