@@ -161,7 +161,7 @@ Partial Public Class frmAnalysis
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' The href is resolved relative to op.xml, so optemplate.xsl must stay in a template
         ' subfolder next to it. Both the working folder and the zip keep that layout.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/optemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/optemplate.xsl""?>")
         ' ROWSET is closed only after the loop. If a query or read throws partway through, the
         ' file is left without its closing tag.
         sw.WriteLine("<ROWSET>")
@@ -317,7 +317,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' The href is relative to refer.xml and points at the stylesheet written just above.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/refertemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/refertemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------refer
         fnumber = 0
@@ -423,7 +423,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at diagtemplate.xsl in the template subfolder.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/diagtemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/diagtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------diag
         fnumber = 0
@@ -533,7 +533,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at drugtemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/drugtemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/drugtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------drug
         fnumber = 0
@@ -652,7 +652,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at procedtemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/procedtemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/procedtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------proced
         fnumber = 0
@@ -764,7 +764,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at persontemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/persontemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/persontemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------person
         fnumber = 0
@@ -865,7 +865,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at epitemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/epitemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/epitemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------epi
         fnumber = 0
@@ -962,7 +962,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at fptemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/fptemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/fptemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------fp
         fnumber = 0
@@ -1062,7 +1062,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at anctemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/anctemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/anctemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------anc
         fnumber = 0
@@ -1194,7 +1194,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at mchtemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/mchtemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/mchtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------mch
         fnumber = 0
@@ -1314,7 +1314,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at pptemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/pptemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/pptemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------pp
         fnumber = 0
@@ -1413,7 +1413,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at chronictemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/chronictemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/chronictemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------chronic
         fnumber = 0
@@ -1521,7 +1521,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at surveiltemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/surveiltemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/surveiltemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------surveil
         fnumber = 0
@@ -1623,7 +1623,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at nutritemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/nutritemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/nutritemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------nutri
         fnumber = 0
@@ -1721,7 +1721,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at deathtemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/deathtemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/deathtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------death
         fnumber = 0
@@ -1841,7 +1841,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at ncdscreentemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/ncdscreentemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/ncdscreentemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------ncdscreen
         fnumber = 0
@@ -1951,7 +1951,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at chronicfutemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/chronicfutemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/chronicfutemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------chronicfu
         fnumber = 0
@@ -2050,7 +2050,7 @@ Partial Public Class frmAnalysis
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
         sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
         ' Points at labfutemplate.xsl.
-        sw.WriteLine("<?xml-stylesheet type='text/xsl' href='template/labfutemplate.xsl'?>")
+        sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/labfutemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
         '-------------------------------------------------------------------------------------labfu
         fnumber = 0

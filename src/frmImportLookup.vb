@@ -534,9 +534,40 @@ Public Class frmImportLookup
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        ' Nothing is imported here and txtFilename is not read. Whatever file was picked, the
-        ' handler only shows this message.
-        MsgBox("กรุณาเลือกข้อมูลให้ถูกต้อง ", MsgBoxStyle.OkOnly, "Error")
+        ' Loads the file in txtFilename into the table of TableLookup: a header line, then one row
+        ' a line, fields separated by "|" in the table's column order. A row whose key is already
+        ' there replaces it. No file, a missing file or a line with another field count shows the
+        ' message and writes nothing; the grid is then filled again by Load.
+        Dim tables As New Dictionary(Of String, String) From {{"hospital", "hospital"}, {"drug", "drug24"}, {"errorcode", "error_code"}, {"clinic", "clinic"}, {"icd10", "icd10"}, {"icd9", "icd9"}, {"vaccine", "vaccine"}, {"educate", "education"}, {"nation", "nation"}, {"religion", "religion"}, {"occupation", "occupation"}, {"chronic", "chronic_diag"}, {"surveil", "surveil_diag"}, {"dental", "dental_diag"}}
+        Dim fields As Integer = 0
+        Dim rows As New List(Of String())
+
+        If tables.ContainsKey(TableLookup) AndAlso txtFilename.Text <> "" AndAlso System.IO.File.Exists(txtFilename.Text) Then
+            command = New MySql.Data.MySqlClient.MySqlCommand("SELECT * FROM " & tables(TableLookup) & " LIMIT 0", conn)
+            reader = command.ExecuteReader()
+            fields = reader.FieldCount
+            reader.Close()
+            For Each line In System.IO.File.ReadAllLines(txtFilename.Text, System.Text.Encoding.Default).Skip(1).Where(Function(l) l <> "")
+                rows.Add(Split(line, "|"))
+            Next
+        End If
+
+        If fields = 0 OrElse rows.Exists(Function(r) r.Length <> fields) Then
+            MsgBox("กรุณาเลือกข้อมูลให้ถูกต้อง ", MsgBoxStyle.OkOnly, "Error")
+            Exit Sub
+        End If
+
+        Dim names = Enumerable.Range(0, fields).Select(Function(i) "@p" & i).ToArray()
+        For Each row In rows
+            command = New MySql.Data.MySqlClient.MySqlCommand("REPLACE INTO " & tables(TableLookup) & " VALUES (" & Join(names, ", ") & ")", conn)
+            For i = 0 To fields - 1
+                command.Parameters.AddWithValue(names(i), row(i))
+            Next
+            command.ExecuteNonQuery()
+        Next
+
+        DataGridView1.Columns.Clear()
+        frmImportLookup_Load(sender, e)
 
     End Sub
 

@@ -96,7 +96,7 @@ Partial Class frmSetup
         Me.btnSave.ForeColor = System.Drawing.Color.Black
         Me.btnSave.Location = New System.Drawing.Point(132, 179)
         Me.btnSave.Name = "btnSave"
-        Me.btnSave.Size = New System.Drawing.Size(75, 23)
+        Me.btnSave.Size = New System.Drawing.Size(75, 30)
         Me.btnSave.TabIndex = 6
         Me.btnSave.Text = "บันทึก"
         Me.btnSave.UseVisualStyleBackColor = True
@@ -106,7 +106,7 @@ Partial Class frmSetup
         Me.btnCancel.ForeColor = System.Drawing.Color.Black
         Me.btnCancel.Location = New System.Drawing.Point(214, 178)
         Me.btnCancel.Name = "btnCancel"
-        Me.btnCancel.Size = New System.Drawing.Size(75, 23)
+        Me.btnCancel.Size = New System.Drawing.Size(75, 30)
         Me.btnCancel.TabIndex = 7
         Me.btnCancel.Text = "ยกเลิก"
         Me.btnCancel.UseVisualStyleBackColor = True

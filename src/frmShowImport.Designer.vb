@@ -48,7 +48,7 @@ Partial Class frmShowImport
         Me.btnCheck.ForeColor = System.Drawing.Color.Black
         Me.btnCheck.Location = New System.Drawing.Point(425, 443)
         Me.btnCheck.Name = "btnCheck"
-        Me.btnCheck.Size = New System.Drawing.Size(116, 23)
+        Me.btnCheck.Size = New System.Drawing.Size(116, 30)
         Me.btnCheck.TabIndex = 1
         Me.btnCheck.Text = "ตรวจสอบข้อมูล"
         Me.btnCheck.UseVisualStyleBackColor = True
@@ -58,7 +58,7 @@ Partial Class frmShowImport
         Me.btnDel.ForeColor = System.Drawing.Color.Black
         Me.btnDel.Location = New System.Drawing.Point(302, 443)
         Me.btnDel.Name = "btnDel"
-        Me.btnDel.Size = New System.Drawing.Size(117, 23)
+        Me.btnDel.Size = New System.Drawing.Size(117, 30)
         Me.btnDel.TabIndex = 2
         Me.btnDel.Text = "ลบรายการที่เลือก"
         Me.btnDel.UseVisualStyleBackColor = True

@@ -101,6 +101,41 @@ Public Class MenuTests
         End Try
     End Sub
 
+    ''' <summary>Related tables > item, เลือกไฟล์นำเข้า on a new TIS-620 file of lines, then นำข้อมูลเข้า; what the boxes said.</summary>
+    Private Shared Function ImportLookup(item As String, ParamArray lines() As String) As List(Of String)
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllLines(file, lines, Text.Encoding.GetEncoding(874))
+        DirectCast(Forms.frmMain.ตารางทเกยวของToolStripMenuItem.DropDownItems(item & "ToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Using answer As New DialogAnswerer(fileName:=file)
+            Forms.frmImportLookup.btnBrowse.PerformClick()
+            Forms.frmImportLookup.Button1.PerformClick()
+            Return answer.Seen
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub RelatedTables_ImportLoadsTheFileIntoTableAndGrid_AKeyAlreadyThereIsReplaced()
+        OpenMain()
+        Scalar("insert into icd9 values('T9B1','เก่า','0')")
+        Try
+            ImportLookup("ICD9", "code|desc_r|validcode", "T9B1|ใหม่|1", "T9B2|สอง|0")
+            Dim f = Forms.frmImportLookup
+            Assert.Equal({"T9B1|ใหม่|1", "T9B2|สอง|0"}, Query("select concat_ws('|',code,desc_r,validcode) from icd9 where code like 'T9B%' order by code"))
+            Assert.Equal({"T9B1|ใหม่|1", "T9B2|สอง|0"}, Rows(f.DataGridView1).Where(Function(r) r.StartsWith("T9B")))
+            Assert.Equal("จำนวนข้อมูล " & Format(Scalar("select count(*) from icd9"), "###,###,##0") & " รายการ", f.Label1.Text)
+        Finally
+            Scalar("delete from icd9 where code like 'T9B%'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RelatedTables_ImportOfALineWithAnotherFieldCount_ShowsTheMessage_LoadsNothing()
+        OpenMain()
+        Dim before = Scalar("select count(*) from hospital")
+        Assert.Equal("กรุณาเลือกข้อมูลให้ถูกต้อง", ImportLookup("หนวยบรการ", "hmain|hname|province_id", "T9B1|หน่วยหนึ่ง|50", "T9B2|หน่วยสอง").Last().Trim())
+        Assert.Equal(before, Scalar("select count(*) from hospital"))
+    End Sub
+
     <Fact>
     Public Sub ManageImported_ListsFileRec_DetailCountsPerType_DeleteEmptiesEveryAllTable()
         Dim types = RecordTypes.OrderBy(Function(t) t).ToArray()

@@ -45,6 +45,7 @@ Public Class StoreExportTests
                          analysis.btnUpdatePerson.PerformClick()
                          Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
                          Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
+                         Assert.Equal({"สมชาย ใจดี"}, Query("select distinct concat(fname,' ',lname) from all_person where filename=@p0", zipName))
                          Assert.Equal(1L, Scalar("select count(*) from file_rec where file_name=@p0", zipName))
                          Assert.False(analysis.btnUpdatePerson.Enabled)
                      End Sub)
@@ -73,7 +74,7 @@ Public Class StoreExportTests
     End Sub
 
     <Fact>
-    Public Sub XmlExport_ZipsTheFailedRecordsWithTheirCodes_WithoutApostrophes()
+    Public Sub XmlExport_ZipsTheFailedRecordsWithTheirCodes_WithoutApostrophes_OpXmlShowsThemThroughItsStylesheet()
         Dim zip = MakeZip(Unit, "20140303120002", New Dictionary(Of String, String) From {
             {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader, Persons(0), Persons(10), Persons(11)})},
             {"SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader,
@@ -91,6 +92,13 @@ Public Class StoreExportTests
                              Assert.Equal({"1 2 T0100 SE02,", "1 3 ZZ SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
                              Assert.Equal({"12 10999 PE04,"}, rows("person.xml", {"PID", "PCUCODE", "CODE_ID"}))
                              Assert.DoesNotContain("'", files("op.xml") & files("person.xml"))
+                             Dim op = XDocument.Parse(files("op.xml"))
+                             Dim href = Text.RegularExpressions.Regex.Match(op.Nodes.OfType(Of XProcessingInstruction).Single(Function(p) p.Target = "xml-stylesheet").Data, "href=""([^""]+)""").Groups(1).Value
+                             Dim xsl As New Xml.Xsl.XslCompiledTransform()
+                             xsl.Load(XDocument.Parse(files(href)).CreateReader())
+                             Dim html As New StringWriter()
+                             xsl.Transform(op.CreateReader(), Nothing, html)
+                             Assert.Matches("<td[^>]*>\s*SE04,\s*</td>", html.ToString())
                          Finally
                              If Directory.Exists(folder) Then Directory.Delete(folder, True)
                          End Try

@@ -128,7 +128,10 @@ Module TestSupport
         End Using
     End Function
 
-    ''' <summary>Makes F21_unit_stamp.zip in a new folder, holding a folder of that name with the files.</summary>
+    ''' <summary>
+    ''' Makes F21_unit_stamp.zip in a new folder, holding a folder of that name with the files, written
+    ''' in code page 874 (TIS-620) as the units write them.
+    ''' </summary>
     Public Function MakeZip(unit As String, stamp As String, files As Dictionary(Of String, String)) As String
         Dim name = "F21_" & unit & "_" & stamp
         Dim dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -136,7 +139,7 @@ Module TestSupport
         Dim zipPath = Path.Combine(dir, name & ".zip")
         Using zip As New Ionic.Zip.ZipFile()
             For Each kv In files
-                zip.AddEntry(name & "/" & kv.Key, kv.Value, Text.Encoding.UTF8)
+                zip.AddEntry(name & "/" & kv.Key, kv.Value, Text.Encoding.GetEncoding(874))
             Next
             zip.Save(zipPath)
         End Using
