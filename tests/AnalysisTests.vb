@@ -42,7 +42,7 @@ Public Class AnalysisTests
                                         Return String.Join(",", Grid(a.DataGridView4, 3))
                                     End Function
                          Assert.Equal({"3", "1,2", "2", "1,2,3"}, {pids(a.rbnFalse), pids(a.rbnTrue), pids(a.rbnCID), pids(a.rbnAll)})
-                         Assert.Equal({"สมชาย ใจดี"}, a.DataGridView4.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(5).Value & " " & r.Cells(6).Value).Distinct())
+                         Assert.Equal({"สมชาย", "ใจดี"}, Grid(a.DataGridView4, 5).Concat(Grid(a.DataGridView4, 6)).Distinct())
                          Assert.Equal(0, a.DataGridView3.Rows.Count)
                          Dim click = Sub(i As Integer)
                                          a.DataGridView4.CurrentCell = a.DataGridView4(1, i)
