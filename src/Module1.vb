@@ -77,10 +77,11 @@ Module Module1
     Public Function CheckInt(ByVal schar As String) As Boolean
         Dim o As Boolean = True
         Dim i As Integer
-        ' An empty string returns True without any character being examined.
+        ' An empty string returns True without any character being examined. At most the first
+        ' fourteen characters are examined.
         If Len(schar) = 0 Then
         Else
-            For i = 0 To 13
+            For i = 0 To Math.Min(13, Len(schar) - 1)
                 If schar(i) = "0" Or schar(i) = "1" Or schar(i) = "2" Or schar(i) = "3" Or schar(i) = "4" _
                 Or schar(i) = "5" Or schar(i) = "6" Or schar(i) = "7" Or schar(i) = "8" Or schar(i) = "9" Then
                 Else

@@ -201,7 +201,7 @@ Partial Public Class frmAnalysis
             If rbnFalse.Checked = True Then
                 ' Error codes starting with SE, OP or DX, and 'CID CHECK', are left out. Only the
                 ' remaining codes make a service row count as having errors in this list.
-                sql = "select a.* from servicetmp a inner join (select id from error_service where filename = @filename and err_code not like 'CID CHECK' and err_code not like 'SE%' and err_code not like 'OP%' and err_code not like 'DX%' group by id) b on a.id = b.id  where a.filename = @filename"
+                sql = "select a.* from servicetmp a inner join (select id from error_service where filename = @filename and err_code not like 'CID CHECK' and err_code not like 'SE%' and err_code not like 'OP%' and err_code not like 'DX%' group by id) b on a.id = b.id  where a.filename = @filename and (a.referin='1' or a.referout='1')"
             ElseIf rbnTrue.Checked = True Then
                 ' A clean row must also have referin or referout equal to the string '1'. The same
                 ' code prefixes as in the error list are ignored.
@@ -319,19 +319,19 @@ Partial Public Class frmAnalysis
             If rbnFalse.Checked = True Then
                 ' Drug rows are listed only when a servicetmp row of the same upload matches on
                 ' pcucode, pid, seq, date_serv and clinic. A drug row that matches several service
-                ' rows is listed once per match. Error ids are checked against drugtmp's id
+                ' rows is listed once, by DISTINCT. Error ids are checked against drugtmp's id
                 ' (b.id).
-                sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             ElseIf rbnTrue.Checked = True Then
                 ' The clean list uses NOT IN on the grouped error ids, joined to servicetmp in the
                 ' same way as the error list.
-                sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             ElseIf rbnCID.Checked = True Then
-                sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic  where b.id in (SELECT id FROM error_drug where filename = @filename and err_code like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic  where b.id in (SELECT id FROM error_drug where filename = @filename and err_code like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             Else
                 ' Without a filter, all drug rows that have a matching service row in this upload
                 ' are listed.
-                sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename = @filename and b.filename = @filename"
+                sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename = @filename and b.filename = @filename"
             End If
             Command = New MySql.Data.MySqlClient.MySqlCommand(sql, conn)
             Command.Parameters.AddWithValue("@filename", File_check & ".zip")
@@ -379,13 +379,13 @@ Partial Public Class frmAnalysis
             If rbnFalse.Checked = True Then
                 ' Procedure rows follow the drug rule. They must match a servicetmp row on the
                 ' same five columns, and b.id is procedtmp's id.
-                sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             ElseIf rbnTrue.Checked = True Then
-                sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             ElseIf rbnCID.Checked = True Then
-                sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic  where b.id in (SELECT id FROM error_proced where filename = @filename and err_code like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic  where b.id in (SELECT id FROM error_proced where filename = @filename and err_code like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             Else
-                sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename = @filename and b.filename = @filename "
+                sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename = @filename and b.filename = @filename "
             End If
             Command = New MySql.Data.MySqlClient.MySqlCommand(sql, conn)
             Command.Parameters.AddWithValue("@filename", File_check & ".zip")

@@ -19,13 +19,19 @@ Partial Public Class frmAnalysis
         ' progress bar.
         Dim tt As Integer = 0
 
-        ' The wait cursor, panel, bar and label are shown once here and hidden only after the
-        ' file_rec step at the end. An exception in any section leaves them visible.
+        ' The wait cursor, panel, bar and label are shown once here and hidden at the end, after
+        ' the file_rec step or an exception.
         Me.Cursor = Cursors.WaitCursor
         Panel1.Visible = True
         ProgressBar1.Visible = True
         Label4.Visible = True
+        ' The button is off while the copy runs, so a click let in by DoEvents starts no second copy.
+        btnUpdatePerson.Enabled = False
 
+        ' Every insert runs on conn1 inside this transaction, committed after file_rec, so a
+        ' failure partway stores nothing of this run and a retry copies each record once.
+        Using tr As MySql.Data.MySqlClient.MySqlTransaction = conn1.BeginTransaction()
+        Try
         ' running is the 1-based number of the row being copied in the current record type. It is
         ' reset to 0 before each section's loop.
         Dim running As Integer
@@ -146,9 +152,9 @@ Partial Public Class frmAnalysis
                 ' rows, so all_* rows can be traced back to their archive.
                 command1.Parameters.AddWithValue("@filename", File_check & ".zip")
 
-                ' Each insert runs on its own, and no transaction is opened in this method. If an
-                ' insert throws, the handler stops, and rows already inserted for this and earlier
-                ' record types stay in place.
+                ' Each insert runs on its own inside the transaction above. If an insert throws,
+                ' the handler stops, and rows already inserted for this and earlier record types
+                ' are rolled back.
                 command1.ExecuteNonQuery()
 
             End While
@@ -329,7 +335,7 @@ Partial Public Class frmAnalysis
             ' out. Only the drug row's own errors are checked; errors on the matching service row
             ' do not exclude it. The join reads servicetmp, not all_service, so it does not depend
             ' on the SERVICE copy above.
-            sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic " & _
+            sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic " & _
                   "where b.id not in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             Command = New MySql.Data.MySqlClient.MySqlCommand(sql, conn)
             Command.Parameters.AddWithValue("@filename", File_check & ".zip")
@@ -404,7 +410,7 @@ Partial Public Class frmAnalysis
             ' A procedure row is copied only when servicetmp holds a visit in the same archive
             ' with the same pcucode, pid, seq, date_serv and clinic, and the procedure row has no
             ' non-CID error of its own.
-            sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic " & _
+            sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic " & _
                   "where b.id not in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
 
             Command = New MySql.Data.MySqlClient.MySqlCommand(sql, conn)
@@ -1272,8 +1278,8 @@ Partial Public Class frmAnalysis
         End If
 
         ' Now is formatted to text and converted back to a Date, so uptime keeps whole seconds
-        ' only.
-        uptime = Format(Now, "dd/MM/yyyy HH:mm:ss")
+        ' only. Every culture reads this layout the same way.
+        uptime = Format(Now, "yyyy-MM-dd HH:mm:ss")
 
         'file_rec
         Dim count_check As Integer
@@ -1309,15 +1315,23 @@ Partial Public Class frmAnalysis
         ' file_rec is written only after every record type has been copied. An exception in any
         ' earlier section leaves the archive's file_rec entry untouched.
         Command.ExecuteNonQuery()
+        tr.Commit()
 
-        ' The button is disabled only after a complete run. A failure in any section leaves it
-        ' enabled, along with the wait cursor and progress controls.
+        ' The button stays disabled after a complete run. A failure in any section, which stores
+        ' nothing, enables it again for a retry.
         btnUpdatePerson.Enabled = False
+        Catch
+            btnUpdatePerson.Enabled = True
+            Throw
+        Finally
+        ' A reader left open on conn by an exception is closed, so conn serves later commands.
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         Panel1.Visible = False
         ProgressBar1.Visible = False
         Label4.Visible = False
-        ' The cursor is restored only on this path, after the file_rec write succeeds.
         Me.Cursor = Cursors.Arrow
+        End Try
+        End Using
     End Sub
 
 End Class

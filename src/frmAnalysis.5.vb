@@ -15,9 +15,9 @@ Partial Public Class frmAnalysis
     Private Sub btnUpdateChronic_Click(sender As System.Object, e As System.EventArgs) Handles btnUpdateChronic.Click
 
         Dim dialog = New FolderBrowserDialog
-        dialog.ShowDialog()
-        ' SelectedPath is used whatever the dialog returned. Every output path and the final zip
-        ' location are built on it.
+        ' A cancelled or closed dialog exports nothing. Every output path and the final zip
+        ' location are built on SelectedPath.
+        If dialog.ShowDialog() <> DialogResult.OK Then Exit Sub
         Dim folderName As String = dialog.SelectedPath()
         Dim sPath As String = folderName
 
@@ -41,10 +41,10 @@ Partial Public Class frmAnalysis
         Dim Line As String
         Dim File As String
         Dim first As Boolean = True
-        ' "hh" is the 12-hour clock with no AM/PM marker. A run at 14:05:09 and one at 02:05:09 on
-        ' the same day both end in 020509. The folder, and therefore the zip name, depends only on
-        ' this stamp and the batch prefix.
-        Dim DateProcess As String = Format(Now, "yyyyMMddhhmmss")
+        ' "HH" is the 24-hour clock, so a run at 14:05:09 ends in 140509 and one at 02:05:09 in
+        ' 020509. The folder, and therefore the zip name, depends only on this stamp and the batch
+        ' prefix.
+        Dim DateProcess As String = Format(Now, "yyyyMMddHHmmss")
         ' The folder is created two levels deep with the same name, prefix plus timestamp at both
         ' levels. Later only the outer folder is zipped, so the archive holds one top-level folder
         ' with the batch name and the text files inside it. CreateDirectory also creates the
@@ -179,9 +179,9 @@ Partial Public Class frmAnalysis
             Application.DoEvents()
             ' Drug rows are exported only when a service row in the same batch matches on all five
             ' of pcucode, pid, seq, date_serv and clinic. A drug with no matching service is
-            ' dropped. If several service rows match, the drug line is written once per matching
-            ' service. b.* keeps the output columns from drugtmp only.
-            sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+            ' dropped. If several service rows match, DISTINCT writes the drug line once. b.*
+            ' keeps the output columns from drugtmp only.
+            sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_drug where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             Command = New MySqlCommand(sql, conn)
             Command.Parameters.AddWithValue("@filename", File_check & ".zip")
             Command.CommandTimeout = 0
@@ -209,9 +209,9 @@ Partial Public Class frmAnalysis
             objWriter_proced.WriteLine("pcucode|pid|seq|date_serv|proced|servpric|d_update|clinic|serv_per|cid")
             Application.DoEvents()
             ' This uses the same five-column join to servicetmp as the drug export. A procedure
-            ' with no matching service in this batch is dropped, and each extra matching service
-            ' row repeats the procedure line.
-            sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
+            ' with no matching service in this batch is dropped, and extra matching service rows
+            ' do not repeat the procedure line.
+            sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id not in (SELECT id FROM error_proced where filename = @filename and err_code not like 'CID CHECK' group by id) and a.filename = @filename and b.filename = @filename "
             Command = New MySqlCommand(sql, conn)
             Command.Parameters.AddWithValue("@filename", File_check & ".zip")
             Command.CommandTimeout = 0

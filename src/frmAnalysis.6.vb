@@ -80,10 +80,9 @@ Partial Public Class frmAnalysis
         Me.Cursor = Cursors.WaitCursor
 
         ' The result is fourteen digits: four-digit year, then two digits each for month, day,
-        ' hour, minute and second. "hh" is the 12-hour hour with no AM/PM marker, so 3:07:09 in
-        ' the afternoon gives the digits 030709. The same string names both the working folder and
-        ' the final zip.
-        Dim filenumber As String = Format(Now, "yyyyMMddhhmmss")
+        ' hour, minute and second. "HH" is the 24-hour hour, so 3:07:09 in the afternoon gives the
+        ' digits 150709. The same string names both the working folder and the final zip.
+        Dim filenumber As String = Format(Now, "yyyyMMddHHmmss")
 
         ' StreamWriter does not create missing folders, so both the working folder and its
         ' template subfolder must exist before the first writer opens.
@@ -97,7 +96,7 @@ Partial Public Class frmAnalysis
         ' and code page 874. Changing the encoding or the write mode means changing every one of
         ' them.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' The stylesheet matches the ROWSET root and emits one HTML table row per ROW child. Each
         ' xsl:value-of below names an element the data loop writes. A name that matches nothing
         ' gives an empty cell, not an error, so a misspelt tag on either side shows up only as a
@@ -158,7 +157,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/op.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' The href is resolved relative to op.xml, so optemplate.xsl must stay in a template
         ' subfolder next to it. Both the working folder and the zip keep that layout.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/optemplate.xsl""?>")
@@ -261,7 +260,7 @@ Partial Public Class frmAnalysis
         ' refertemplate.xsl has the same columns as optemplate.xsl, because both files are built
         ' from servicetmp rows. Only the title differs.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -315,7 +314,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/refer.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' The href is relative to refer.xml and points at the stylesheet written just above.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/refertemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -375,7 +374,7 @@ Partial Public Class frmAnalysis
         '-------------template------------------------------diag.xml
         fn = path & "/rep_f21_" & filenumber & "/template/diagtemplate.xsl"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -421,7 +420,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/diag.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at diagtemplate.xsl in the template subfolder.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/diagtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -481,7 +480,7 @@ Partial Public Class frmAnalysis
         ' drugtemplate.xsl adds DRUGNAME, a column not read from drugtmp but filled by the drug24
         ' lookup in the loop below.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -531,7 +530,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/drug.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at drugtemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/drugtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -540,9 +539,9 @@ Partial Public Class frmAnalysis
         ' Rows come from drugtmp, since only b.* is selected. servicetmp is used only to require a
         ' visit in the same filename that matches on all five of pcucode, pid, seq, date_serv and
         ' clinic. A drug row with no such visit is skipped. A drug row that matches two servicetmp
-        ' rows is written twice, with consecutive NUMROW values. A NULL in any of the five columns
-        ' never matches under =.
-        sql = "select b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_drug where err_code not like 'CID CHECK' and filename = @filename group by id) and a.filename = @filename and b.filename = @filename "
+        ' rows is written once, by DISTINCT. A NULL in any of the five columns never matches
+        ' under =.
+        sql = "select distinct b.* from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_drug where err_code not like 'CID CHECK' and filename = @filename group by id) and a.filename = @filename and b.filename = @filename "
         Command = New MySqlCommand(sql, conn)
         Command.Parameters.AddWithValue("@filename", File_check + ".zip")
         Command.CommandTimeout = 0
@@ -572,7 +571,7 @@ Partial Public Class frmAnalysis
             ' If several drug24 rows share this didstd, the last one read wins. If there are none,
             ' drugName stays empty.
             While reader2.Read
-                drugName = reader2.Item("drugname")
+                drugName = reader2.Item("drugname").ToString
             End While
             reader2.Close()
 
@@ -606,7 +605,7 @@ Partial Public Class frmAnalysis
         '-------------template------------------------------proced.xml
         fn = path & "/rep_f21_" & filenumber & "/template/procedtemplate.xsl"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -650,7 +649,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/proced.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at procedtemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/procedtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -658,8 +657,8 @@ Partial Public Class frmAnalysis
         fnumber = 0
         ' Same shape as the drug query, applied to procedtmp and error_proced. A procedure row
         ' needs a servicetmp row in the same filename with matching pcucode, pid, seq, date_serv
-        ' and clinic, and it is written once per such match.
-        sql = "select b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_proced where err_code not like 'CID CHECK' and filename = @filename group by id) and a.filename = @filename and b.filename = @filename "
+        ' and clinic, and it is written once however many rows match.
+        sql = "select distinct b.* from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where b.id in (SELECT id FROM error_proced where err_code not like 'CID CHECK' and filename = @filename group by id) and a.filename = @filename and b.filename = @filename "
         Command = New MySqlCommand(sql, conn)
         Command.Parameters.AddWithValue("@filename", File_check + ".zip")
         Command.CommandTimeout = 0
@@ -708,7 +707,7 @@ Partial Public Class frmAnalysis
         '-------------template------------------------------person.xml
         fn = path & "/rep_f21_" & filenumber & "/template/persontemplate.xsl"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -762,7 +761,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/person.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at persontemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/persontemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -821,7 +820,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/epitemplate.xsl"
         ' epitemplate.xsl shows VCCTYPE and VCCPLACE after the usual visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -863,7 +862,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/epi.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at epitemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/epitemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -918,7 +917,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/fptemplate.xsl"
         ' fptemplate.xsl shows FPTYPE and FPPLACE after the visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -960,7 +959,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/fp.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at fptemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/fptemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1016,7 +1015,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/anctemplate.xsl"
         ' anctemplate.xsl has APLACE, ANCNO and GA columns but no ANCRES column.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1060,7 +1059,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/anc.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at anctemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/anctemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1116,7 +1115,7 @@ Partial Public Class frmAnalysis
         '-------------template------------------------------mch.xml
         fn = path & "/rep_f21_" & filenumber & "/template/mchtemplate.xsl"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1192,7 +1191,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/mch.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at mchtemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/mchtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1254,7 +1253,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/pptemplate.xsl"
         ' pptemplate.xsl, like the MCH sheet, has no SEQ or DATE_SERV column.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1312,7 +1311,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/pp.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at pptemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/pptemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1371,7 +1370,7 @@ Partial Public Class frmAnalysis
         ' chronictemplate.xsl shows DATEDX, CHRONIC and TYPEDIS. It has no SEQ or DATE_SERV
         ' columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1411,7 +1410,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/chronic.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at chronictemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/chronictemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1467,7 +1466,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/surveiltemplate.xsl"
         ' surveiltemplate.xsl shows the visit columns followed by the illness fields.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1519,7 +1518,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/surveil.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at surveiltemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/surveiltemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1577,7 +1576,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/nutritemplate.xsl"
         ' nutritemplate.xsl shows AGEMONTH, WEIGHT and HEIGHT after the visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1621,7 +1620,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/nutri.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at nutritemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/nutritemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1677,7 +1676,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/deathtemplate.xsl"
         ' deathtemplate.xsl shows DDEATH, CDEATH_A, CDEATH and PDEATH, with no visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1719,7 +1718,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/death.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at deathtemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/deathtemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1773,7 +1772,7 @@ Partial Public Class frmAnalysis
         '-------------template------------------------------ncdscreen.xml
         fn = path & "/rep_f21_" & filenumber & "/template/ncdscreentemplate.xsl"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1839,7 +1838,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/ncdscreen.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at ncdscreentemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/ncdscreentemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -1897,7 +1896,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/chronicfutemplate.xsl"
         ' chronicfutemplate.xsl shows the follow-up measurements after the visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -1949,7 +1948,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/chronicfu.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at chronicfutemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/chronicfutemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")
@@ -2006,7 +2005,7 @@ Partial Public Class frmAnalysis
         fn = path & "/rep_f21_" & filenumber & "/template/labfutemplate.xsl"
         ' labfutemplate.xsl shows LABTEST and LABRESULT after the visit columns.
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         sw.WriteLine("<xsl:stylesheet version='1.0' xmlns:xsl='http://www.w3.org/1999/XSL/Transform'>")
         sw.WriteLine("<xsl:template match='ROWSET'>")
         sw.WriteLine("<html>")
@@ -2048,7 +2047,7 @@ Partial Public Class frmAnalysis
         '-----------------------------------------tem template------------------------------------
         fn = path & "/rep_f21_" & filenumber & "/labfu.xml"
         sw = New System.IO.StreamWriter(fn, chk1, System.Text.Encoding.GetEncoding(874))
-        sw.WriteLine("<?xml version=""1.0"" encoding=""UTF-8""?>")
+        sw.WriteLine("<?xml version=""1.0"" encoding=""windows-874""?>")
         ' Points at labfutemplate.xsl.
         sw.WriteLine("<?xml-stylesheet type=""text/xsl"" href=""template/labfutemplate.xsl""?>")
         sw.WriteLine("<ROWSET>")

@@ -19,14 +19,14 @@ Partial Public Class frmAnalysis
         rt.Size = New Size(rt.Width - 1, rt.Height)
         Dim s As String = Tab.Text
         If TabControl1.SelectedIndex = e.Index Then
-            br = New SolidBrush(Color.LawnGreen)
+            br = Brushes.LawnGreen
             g.FillRectangle(br, rt)
-            br = New SolidBrush(Color.Black)
+            br = Brushes.Black
             g.DrawString(s, TabControl1.Font, br, r, sf)
         Else
-            br = New SolidBrush(Color.Honeydew)
+            br = Brushes.Honeydew
             g.FillRectangle(br, rt)
-            br = New SolidBrush(Color.Black)
+            br = Brushes.Black
             g.DrawString(s, TabControl1.Font, br, r, sf)
         End If
     End Sub
@@ -126,8 +126,9 @@ Partial Public Class frmAnalysis
         str = "_____________________________________________________________________________________"
         e.Graphics.DrawString(str, fnt2, sb, 50, 275 + i)
 
-        str = "วันที่พิมพ์ : " & Format(Now(), "d/M/yyyy hh:mm:ss")
+        str = "วันที่พิมพ์ : " & Format(Now(), "d/M/yyyy HH:mm:ss")
         e.Graphics.DrawString(str, fnt2, sb, 500, 315 + i)
+        fnt.Dispose() : fnt2.Dispose() : fnt3.Dispose() : sb.Dispose() : sb2.Dispose()
     End Sub
 
     Private Sub btnReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReport.Click

@@ -230,9 +230,9 @@ Partial Public Class frmAnalysis
             sql = "SELECT count(*) as numrows FROM servicetmp where filename = @file  "
 
         ElseIf mtable = "drug" Then
-            sql = "select count(*) as numrows from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file "
+            sql = "select count(distinct b.id) as numrows from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file "
         ElseIf mtable = "proced" Then
-            sql = "select count(*) as numrows from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file "
+            sql = "select count(distinct b.id) as numrows from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file "
         Else
             ' The table name is built from mtable, giving "<mtable>tmp" here and "error_<mtable>"
             ' below. The Load handler supplies only fixed literals.
@@ -264,10 +264,10 @@ Partial Public Class frmAnalysis
         ElseIf mtable = "drug" Then
             ' A drug error is counted only if its row joins to a service in the same file. This
             ' keeps failures inside the same set that the total at the first query counts.
-            sql = "select count(*) as numrows from (select b.id from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file and b.id in (SELECT id FROM error_drug where filename = @file and err_code not like 'CID CHECK' group by id)) z "
+            sql = "select count(*) as numrows from (select distinct b.id from servicetmp a inner join drugtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file and b.id in (SELECT id FROM error_drug where filename = @file and err_code not like 'CID CHECK' group by id)) z "
         ElseIf mtable = "proced" Then
 
-            sql = "select count(*) as numrows from (select b.id from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file and b.id in (SELECT id FROM error_proced where filename = @file and err_code not like 'CID CHECK' group by id)) z "
+            sql = "select count(*) as numrows from (select distinct b.id from servicetmp a inner join procedtmp b on a.pcucode=b.pcucode and a.pid=b.pid and a.seq=b.seq and a.date_serv=b.date_serv and a.clinic=b.clinic where a.filename=@file and b.filename=@file and b.id in (SELECT id FROM error_proced where filename = @file and err_code not like 'CID CHECK' group by id)) z "
         Else
             sql = "select count(*) as numrows from (SELECT id FROM error_" + mtable + " where filename = @file and err_code not like 'CID CHECK' group by id) z "
         End If
@@ -283,6 +283,9 @@ Partial Public Class frmAnalysis
             Exit While
         End While
         Reader.Close()
+        ' A type with no rows, such as REFER for a package with no referral, has nothing that
+        ' failed, so it passes at 100 rather than dividing by zero.
+        Dim rate As Double = If(all = 0, 100, ((all - r) * 100) / all)
 
         ' Drug, diag, proced and refer rows go to DataGridView2; all others go to DataGridView1.
         ' This split must match the counter the Load handler passes: d for these four, c for the
@@ -300,9 +303,9 @@ Partial Public Class frmAnalysis
             DataGridView2.Rows(mloop).Cells(3).Value = Format(r, "###,###,##0")
             ' The pass rate is (all - r) * 100 / all. For example, all = 200 and r = 15 give 185
             ' passed and "92.50".
-            DataGridView2.Rows(mloop).Cells(4).Value = Format(((all - r) * 100) / all, "##0.00")
+            DataGridView2.Rows(mloop).Cells(4).Value = Format(rate, "##0.00")
             numDiv = numDiv + 1
-            all_per = all_per + (((all - r) * 100) / all)
+            all_per = all_per + rate
 
         Else
             DataGridView1.Rows.Add()
@@ -315,9 +318,9 @@ Partial Public Class frmAnalysis
             DataGridView1.Rows(mloop).Cells(1).Value = Format(all, "###,###,##0")
             DataGridView1.Rows(mloop).Cells(2).Value = Format(all - r, "###,###,##0")
             DataGridView1.Rows(mloop).Cells(3).Value = Format(r, "###,###,##0")
-            DataGridView1.Rows(mloop).Cells(4).Value = Format(((all - r) * 100) / all, "##0.00")
+            DataGridView1.Rows(mloop).Cells(4).Value = Format(rate, "##0.00")
             numDiv = numDiv + 1
-            all_per = all_per + (((all - r) * 100) / all)
+            all_per = all_per + rate
         End If
 
         Return True

@@ -124,7 +124,7 @@ Partial Public Class frmImport
                         Dim rs As MySqlDataReader
                         Dim b As Integer = 0
                         Dim strSelect, strUpdate, strInsert As String
-                        DateCreate = Format(Now, "dd/MM/yyyy hh:mm:ss")
+                        DateCreate = Format(Now, "yyyy-MM-dd HH:mm:ss")
 
                         'update file_import
                         strSelect = "SELECT count(*) as numf FROM file_import where file_name = @file_name"

@@ -30,9 +30,10 @@ Partial Public Class frmImport
         ' Rows are addressed as Rows(mcount) with mcount starting at 0, which holds only if the
         ' grid is empty when the loop starts.
         DataGridView1.Rows.Clear()
+        OpenFileDialog1.FileName = ""
         OpenFileDialog1.ShowDialog()
-        ' An empty FileName is the only sign this method reads that nothing was chosen; the
-        ' ShowDialog result is not checked.
+        ' FileName is cleared before the dialog, so an empty FileName is the only sign this method
+        ' reads that nothing was chosen; the ShowDialog result is not checked.
         If OpenFileDialog1.FileName = "" Then
             Exit Sub
         End If
@@ -68,12 +69,10 @@ Partial Public Class frmImport
         Using zip1 As ZipFile = ZipFile.Read(zipToUnpack)
             Dim entry As ZipEntry
             For Each entry In zip1
-                ' Only entries that resolve inside the application folder are extracted; any
-                ' others are skipped without a message.
-                If IsInsideFolder(UnzipPath, entry.FileName) Then
-                    ' Entries outside that named folder are still written into the application
-                    ' folder and replace same-named files there. Only the named folder is scanned
-                    ' below.
+                ' Only entries that resolve inside the folder named after the zip are extracted;
+                ' any others are skipped without a message, so none replaces a file of the
+                ' application folder. Only the named folder is scanned below.
+                If IsInsideFolder(Path.Combine(UnzipPath, File_check), Path.Combine(UnzipPath, entry.FileName)) Then
                     entry.Extract(UnzipPath, ExtractExistingFileAction.OverwriteSilently)
                 End If
             Next
@@ -100,7 +99,7 @@ Partial Public Class frmImport
 
         '-----------selelect file *.txt-------------
         For Each fi In aryFi
-            Dim strarray() As String
+            Dim strarray() As String = {}
             Dim ln As String
             Dim strArr() As String
             Dim i, totnum As Integer
@@ -110,7 +109,8 @@ Partial Public Class frmImport
             PrId = New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\" & Mid$(strFilename, 1, Len(strFilename) - 4) & "\" & fi.Name, System.Text.Encoding.Default)
 
             ' Only the first line, the header, is read, because Exit While leaves after one pass.
-            ' For a file with no lines the body never runs and strarray is not assigned here.
+            ' For a file with no lines the body never runs and strarray stays empty, so the
+            ' file fails its field count.
             While PrId.Peek() <> -1
                 ln = PrId.ReadLine
                 ' The split is on "|" only and keeps empty items. "PCUCODE|CID|" yields three

@@ -16,9 +16,10 @@ Public Class frmSetup
         ' wins.
         Do While myData.Read
             txtHname.Text = myData.Item("hname")
-            txtProv.Text = myData.Item("mprovince_name")
+            ' A province_id with no province row gives NULL in the two province columns, read as "".
+            txtProv.Text = myData.Item("mprovince_name").ToString
             mprovince_id = myData.Item("province_id")
-            mnhso_zone = myData.Item("mnhso_zone")
+            mnhso_zone = myData.Item("mnhso_zone").ToString
         Loop
         myData.Close()
 

@@ -161,9 +161,8 @@ Public Class frmShowImport
             Cursor = Cursors.WaitCursor
             Dim strx As String
             strx = DataGridView1.Item(1, DataGridView1.CurrentRow.Index).Value
-            ' LIKE treats % and _ in the name as wildcards, whereas the tables below match with =.
             ' The full name, extension included, is the key for every table.
-            sql = "delete FROM file_import where file_name like @filename "
+            sql = "delete FROM file_import where file_name = @filename "
             command = New MySql.Data.MySqlClient.MySqlCommand(sql, conn)
             command.Parameters.AddWithValue("@filename", strx)
             ' Each delete runs on its own with no transaction. If one throws, the rows already

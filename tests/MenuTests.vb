@@ -24,7 +24,7 @@ Public Class MenuTests
     <Fact>
     Public Sub ServiceUnit_ShowsHospitalAndProvince_SaveWritesSetup_UnknownRefused_ImportAsksFirst_AboutShowsIt()
         Dim kept = Query("select concat_ws('|',hmain,hname,province_id,province_name,nhso_zone) from setup where id=1")(0).Split("|"c)
-        Scalar("insert into province values('T1','จังหวัดทดสอบ','T9'); insert into hospital values('T0001','หน่วยทดสอบ','T1')")
+        Scalar("insert into province values('T1','จังหวัดทดสอบ','T9'); insert into hospital values('T0001','หน่วยทดสอบ','T1'),('T0003','ไม่มีจังหวัด','T8')")
         Try
             Scalar("update setup set hmain='999999999' where id=1")
             OpenMain()
@@ -46,6 +46,8 @@ Public Class MenuTests
                 Assert.Equal("ไม่พบข้อมูล", setup.txtHname.Text)
                 setup.btnSave.PerformClick()
                 Assert.Equal("999999999", Scalar("select hmain from setup where id=1"))
+                setup.txtHmain.Text = "T0003"
+                Assert.Equal({"ไม่มีจังหวัด", ""}, {setup.txtHname.Text, setup.txtProv.Text})
                 setup.txtHmain.Text = "T0001"
                 Assert.Equal({"หน่วยทดสอบ", "จังหวัดทดสอบ"}, {setup.txtHname.Text, setup.txtProv.Text})
                 setup.btnSave.PerformClick()
@@ -59,7 +61,7 @@ Public Class MenuTests
             Assert.Equal({"T0001", "หน่วยทดสอบ"}, {Forms.frmAbout.lblHmain.Text, Forms.frmAbout.lblHname.Text})
         Finally
             Scalar("update setup set hmain=@p0,hname=@p1,province_id=@p2,province_name=@p3,nhso_zone=@p4 where id=1", kept)
-            Scalar("delete from hospital where hmain='T0001'; delete from province where province_id='T1'")
+            Scalar("delete from hospital where hmain in ('T0001','T0003'); delete from province where province_id='T1'")
         End Try
     End Sub
 

@@ -51,7 +51,7 @@ Public Class StartImportTests
     End Sub
 
     <Fact>
-    Public Sub ImportBrowseThenCheck_LoadsTheZipIntoStagingAndOpensTheAnalysis()
+    Public Sub ImportBrowseThenCheck_LoadsTheZipIntoStagingAndOpensTheAnalysis_InAMonthFirstCultureToo()
         Dim zip = MakeZip(Unit, "20140101120000", New Dictionary(Of String, String) From {
             {"PERSON.TXT", PersonHeader & vbCrLf & Person("1", "3100000000010", "1", "19800101") & vbCrLf & Person("2", "3100000000011", "2", "19900101") & vbCrLf},
             {"SERVICE.TXT", ServiceHeader & vbCrLf & Service("1", "1", "20140105") & vbCrLf},
@@ -68,7 +68,8 @@ Public Class StartImportTests
                 End Using
                 Assert.Equal(zip, import.txtFilename.Text)
                 Assert.Equal(3, import.DataGridView1.Rows.Count)
-                import.btCheck.PerformClick()
+                InCulture("en-US", Sub() import.btCheck.PerformClick())
+                Assert.InRange(Date.Parse(CStr(Scalar("select date_create from file_import where file_name=@p0", zipName)), New Globalization.CultureInfo("en-US")), Now.AddMinutes(-2), Now)
                 Assert.Equal(2L, Scalar("select count(*) from persontmp where filename=@p0", zipName))
                 Assert.Equal("3100000000011", Scalar("select cid from persontmp where filename=@p0 and pid='2'", zipName))
                 Assert.Equal(1L, Scalar("select count(*) from servicetmp where filename=@p0 and date_serv='20140105'", zipName))
@@ -80,6 +81,32 @@ Public Class StartImportTests
             Finally
                 DeleteImport(zipName)
             End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Browse_RefusesAShortName_WritesNothingOutsideTheNamedFolder_ReportsAnEmptyFile()
+        Dim outside = Guid.NewGuid().ToString("N") & ".txt"
+        Dim rootZip = MakeZip(Unit, "20140101120001", New Dictionary(Of String, String))
+        Using z = Ionic.Zip.ZipFile.Read(rootZip)
+            z.AddEntry(outside, "x")
+            z.Save()
+        End Using
+        Dim browse = Function(zip As String) As String
+                         Using answer As New DialogAnswerer(fileName:=zip)
+                             Forms.frmImport.btnBrowse.PerformClick()
+                             Return answer.Seen.Skip(1).FirstOrDefault()
+                         End Using
+                     End Function
+        Using UnitInSetup(Unit)
+            OpenMain()
+            Forms.frmMain.นำขอมลเขาToolStripMenuItem.PerformClick()
+            Assert.StartsWith("รูปแบบไฟล์นำเข้าไม่ถูกต้อง", browse(MakeZip(Unit, "2014", New Dictionary(Of String, String) From {{"PERSON.TXT", PersonHeader}})))
+            Assert.StartsWith(" ตำแหน่งที่เก็บไฟล์ไม่ถูกต้อง", browse(rootZip))
+            Assert.False(File.Exists(Path.Combine(MyProject.Application.Info.DirectoryPath, outside)))
+            Assert.Null(browse(MakeZip(Unit, "20140101120002", New Dictionary(Of String, String) From {{"PERSON.TXT", ""}})))
+            Dim row = Forms.frmImport.DataGridView1.Rows(0)
+            Assert.Equal({"PERSON.TXT", "โครงสร้างแฟ้มไม่ถูกต้อง --> จำนวนฟิลด์ไม่ครบตามโครงสร้างแฟ้ม PERSON"}, {row.Cells(1).Value, row.Cells(2).Value})
         End Using
     End Sub
 End Class

@@ -18,6 +18,27 @@ Public Class StoreExportTests
             {"ANC.TXT", AncHeader & vbCrLf & Anc("1", "1", "20140105")}})
     End Function
 
+    ''' <summary>
+    ''' The passing zip with a visit of PERSON 1 listed twice in SERVICE, no referral, and a
+    ''' diagnosis, a drug and a procedure of that visit; every one passes.
+    ''' </summary>
+    Private Shared Function PassingZipWithVisits(stamp As String) As String
+        Dim zip = PassingZip(stamp)
+        Dim name = Path.GetFileNameWithoutExtension(zip) & "/"
+        Using z = ZipFile.Read(zip)
+            z.AddEntry(name & "SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader, Service("1", "1", "20140105"), Service("1", "1", "20140105")}), Text.Encoding.GetEncoding(874))
+            z.AddEntry(name & "DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00"), Text.Encoding.GetEncoding(874))
+            z.AddEntry(name & "DRUG.TXT", DrugHeader & vbCrLf & Drug("T100"), Text.Encoding.GetEncoding(874))
+            z.AddEntry(name & "PROCED.TXT", ProcedHeader & vbCrLf & String.Join("|", {Unit, "1", "1", "20140105", "T9900", "100", "20140101120000", "T0100", "1", GoodCid}), Text.Encoding.GetEncoding(874))
+            z.Save()
+        End Using
+        Return zip
+    End Function
+
+    Private Shared Function Drug(didstd As String) As String
+        Return String.Join("|", {Unit, "1", "1", "20140105", "D1", "1", "10", "5", "ยาทดสอบ", didstd, "1", "1", "20140101120000", "T0100", GoodCid})
+    End Function
+
     ''' <summary>Clicks an analysis button that asks for a folder, answering with a new one; its entries.</summary>
     Private Shared Function ExportTo(button As Button, folder As String) As String()
         Directory.CreateDirectory(folder)
@@ -37,36 +58,68 @@ Public Class StoreExportTests
     End Function
 
     <Fact>
-    Public Sub Store_CopiesPassedAndCidOnlyRecordsToAllTables_RecordsTheZipInFileRec()
-        Dim zip = PassingZip("20140303120000")
+    Public Sub Store_CopiesPassedAndCidOnlyRecordsToAllTables_EachDrugAndProcedureOnce_RecordsTheZipInFileRec()
+        Dim zip = PassingZipWithVisits("20140303120000")
         Checked(zip, Sub(zipName)
                          Dim analysis = Forms.frmAnalysis
+                         Assert.Equal({"REFER 0 0 0 100.00", "DIAG.TXT 1 1 0 100.00", "DRUG.TXT 1 1 0 100.00", "PROCED.TXT 1 1 0 100.00"},
+                                      analysis.DataGridView2.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
                          Assert.True(analysis.btnUpdatePerson.Enabled)
-                         analysis.btnUpdatePerson.PerformClick()
+                         Dim enabledWhileStoring As New List(Of Boolean)
+                         AddHandler analysis.Label4.TextChanged, Sub() enabledWhileStoring.Add(analysis.btnUpdatePerson.Enabled)
+                         InCulture("en-US", Sub() analysis.btnUpdatePerson.PerformClick())
+                         Assert.DoesNotContain(True, enabledWhileStoring)
                          Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
                          Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
                          Assert.Equal({"สมชาย ใจดี"}, Query("select distinct concat(fname,' ',lname) from all_person where filename=@p0", zipName))
-                         Assert.Equal(1L, Scalar("select count(*) from file_rec where file_name=@p0", zipName))
+                         Assert.Equal({2L, 1L, 1L}, {"service", "drug", "proced"}.Select(Function(t) Scalar("select count(*) from all_" & t & " where filename=@p0", zipName)))
+                         Assert.InRange(Date.Parse(CStr(Scalar("select date_create from file_rec where file_name=@p0", zipName)), New Globalization.CultureInfo("en-US")), Now.AddMinutes(-2), Now)
                          Assert.False(analysis.btnUpdatePerson.Enabled)
                      End Sub)
     End Sub
 
     <Fact>
-    Public Sub Export_ZipsOneTxtPerTypeWithItsHeaderAndOnlyThePassedRecords()
-        Dim zip = PassingZip("20140303120001")
+    Public Sub Store_AFailurePartwayStoresNothing_FreesTheConnection_AndTheRetryStoresEachRecordOnce()
+        Dim zip = PassingZip("20140303120003")
+        Checked(zip, Sub(zipName)
+                         Dim analysis = Forms.frmAnalysis
+                         Dim persons = Function() Scalar("select count(*) from all_person where filename=@p0", zipName)
+                         Scalar("rename table all_anc to all_anc_away")
+                         Try
+                             Assert.ThrowsAny(Of Exception)(Sub() analysis.btnUpdatePerson.PerformClick())
+                         Finally
+                             Scalar("rename table all_anc_away to all_anc")
+                         End Try
+                         Assert.Equal(0L, persons())
+                         Assert.Equal(1L, New MySql.Data.MySqlClient.MySqlCommand("select 1", Module1.conn).ExecuteScalar())
+                         Assert.False(analysis.Panel1.Visible)
+                         Assert.True(analysis.btnUpdatePerson.Enabled)
+                         analysis.btnUpdatePerson.PerformClick()
+                         Assert.Equal(11L, persons())
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Export_ZipsOneTxtPerTypeWithItsHeaderAndOnlyThePassedRecords_NothingWhenCancelled()
+        Dim zip = PassingZipWithVisits("20140303120001")
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Checked(zip, Sub(zipName)
                          Try
+                             Using cancel As New DialogAnswerer(folder:="")
+                                 Forms.frmAnalysis.btnUpdateChronic.PerformClick()
+                                 Assert.Equal({""}, cancel.Seen)
+                             End Using
                              Dim made = ExportTo(Forms.frmAnalysis.btnUpdateChronic, folder).Single()
                              Dim name = Path.GetFileNameWithoutExtension(made)
                              Assert.Matches("^F21_10999_\d{14}\.zip$", Path.GetFileName(made))
                              Dim files = Entries(made)
-                             Assert.Equal({name & "/anc.txt", name & "/person.txt"}, files.Keys.OrderBy(Function(k) k))
+                             Assert.Equal({"anc", "diag", "drug", "person", "proced", "service"}.Select(Function(t) name & "/" & t & ".txt"), files.Keys.OrderBy(Function(k) k))
                              Dim lines = Function(file As String) files(name & "/" & file).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
                              Assert.Equal(PersonHeader, lines("person.txt")(0), ignoreCase:=True)
                              Assert.Equal(Persons.Take(11), lines("person.txt").Skip(1))
                              Assert.Equal(AncHeader, lines("anc.txt")(0), ignoreCase:=True)
                              Assert.Equal({Anc("1", "1", "20140105")}, lines("anc.txt").Skip(1))
+                             Assert.Equal({Drug("T100")}, lines("drug.txt").Skip(1))
                          Finally
                              If Directory.Exists(folder) Then Directory.Delete(folder, True)
                          End Try
@@ -78,8 +131,9 @@ Public Class StoreExportTests
         Dim zip = MakeZip(Unit, "20140303120002", New Dictionary(Of String, String) From {
             {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader, Persons(0), Persons(10), Persons(11)})},
             {"SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader,
-                Service("1", "1", "20140105"), Service("1", "2", "20120101"), Service("1", "3", "20140105", clinic:="Z'Z")})},
-            {"DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00")}})
+                Service("1", "1", "20140105"), Service("1", "1", "20140105"), Service("1", "2", "20120101"), Service("1", "3", "20140105", clinic:="Z'ก")})},
+            {"DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00")},
+            {"DRUG.TXT", DrugHeader & vbCrLf & Drug("T404")}})
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Checked(zip, Sub(zipName)
                          Try
@@ -87,10 +141,12 @@ Public Class StoreExportTests
                              Assert.Matches("^rep_f21_\d{14}\.zip$", Path.GetFileName(made))
                              Dim files = Entries(made)
                              Assert.Contains("template/optemplate.xsl", files.Keys)
-                             Dim rows = Function(file As String, cols As String()) XDocument.Parse(files(file)).Root.Elements("ROW").
+                             ' Each file is read as a browser reads it, in the encoding its declaration names.
+                             Dim rows = Function(file As String, cols As String()) XDocument.Load(New MemoryStream(Text.Encoding.GetEncoding(874).GetBytes(files(file)))).Root.Elements("ROW").
                                  Select(Function(r) String.Join(" ", cols.Select(Function(c) r.Element(c).Value))).OrderBy(Function(x) x)
-                             Assert.Equal({"1 2 T0100 SE02,", "1 3 ZZ SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
+                             Assert.Equal({"1 2 T0100 SE02,", "1 3 Zก SE04,"}, rows("op.xml", {"PID", "SEQ", "CLINIC", "CODE_ID"}))
                              Assert.Equal({"12 10999 PE04,"}, rows("person.xml", {"PID", "PCUCODE", "CODE_ID"}))
+                             Assert.Equal({"1 T404 RX04,"}, rows("drug.xml", {"PID", "DIDSTD", "CODE_ID"}))
                              Assert.DoesNotContain("'", files("op.xml") & files("person.xml"))
                              Dim op = XDocument.Parse(files("op.xml"))
                              Dim href = Text.RegularExpressions.Regex.Match(op.Nodes.OfType(Of XProcessingInstruction).Single(Function(p) p.Target = "xml-stylesheet").Data, "href=""([^""]+)""").Groups(1).Value

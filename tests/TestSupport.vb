@@ -26,7 +26,8 @@ Module TestSupport
     ''' <summary>
     ''' Answers every modal box that opens while it lives: clicks the button whose caption holds
     ''' answer (a message box's "Yes"/"OK", a file dialog's file name then "Open", a folder dialog's
-    ''' Folder picked in its tree then "OK"), and keeps the boxes' texts in Seen.
+    ''' Folder picked in its tree then "OK", or "Cancel" for an empty Folder), and keeps the boxes'
+    ''' texts in Seen.
     ''' </summary>
     Public Class DialogAnswerer
         Implements IDisposable
@@ -57,6 +58,10 @@ Module TestSupport
                     Click(f, "Open")
                 ElseIf Folder IsNot Nothing AndAlso name = "DialogForm" Then
                     Seen.Add(Folder)
+                    If Folder = "" Then
+                        Click(f, "Cancel")
+                        Continue For
+                    End If
                     Dim tree = All(f).OfType(Of TreeView).First()
                     tree.SelectedNode = FindFolder(tree.Nodes)
                     Click(f, "OK")
@@ -162,6 +167,8 @@ Public MustInherit Class ProgramTest
     Public Const ServiceHeader = "PCUCODE|PID|SEQ|DATE_SERV|LOCATE|PTTYPE|INTIME|PRICE|INSTYPE|INSID|MAIN|PAY|REFERIN|REFINHOS|REFEROUT|REFOUHOS|D_UPDATE|CLINIC|SERVICE_TYPE|COST|CID"
     Public Const DiagHeader = "PCUCODE|PID|SEQ|DATE_SERV|DIAGTYPE|DIAGCODE|D_UPDATE|CLINIC|CID"
 
+    Public Const DrugHeader = "PCUCODE|PID|SEQ|DATE_SERV|DID|AMOUNT|DRUGPRIC|DRUGCOST|DNAME|DIDSTD|UNIT|UNIT_PACKING|D_UPDATE|CLINIC|CID"
+    Public Const ProcedHeader = "PCUCODE|PID|SEQ|DATE_SERV|PROCED|SERVPRIC|D_UPDATE|CLINIC|SERV_PER|CID"
     Public Const AncHeader = "PCUCODE|PID|SEQ|DATE_SERV|APLACE|GRAVIDA|ANCNO|GA|ANCRES|D_UPDATE|CID"
     ''' <summary>A CID that passes ChkCID.</summary>
     Public Const GoodCid = "3100000000012"
@@ -182,9 +189,20 @@ Public MustInherit Class ProgramTest
         Return String.Join("|", {Unit, pid, seq, dateServ, Unit, "1", "1", "20", "1", "20140101120000", GoodCid})
     End Function
 
+    ''' <summary>Runs body with culture as the machine's culture.</summary>
+    Public Shared Sub InCulture(culture As String, body As Action)
+        Dim kept = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(culture)
+        Try
+            body()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kept
+        End Try
+    End Sub
+
     ''' <summary>The reference rows the records above name, until disposed.</summary>
     Protected Function ReferenceRows() As IDisposable
-        Dim rows = {"nation|nation_id|T99", "religion|religion_id|T1", "occupation|occupa_id|T00", "education|educate_id|T1", "clinic|clinic_id|T0100", "icd10|code|TJ00"}
+        Dim rows = {"nation|nation_id|T99", "religion|religion_id|T1", "occupation|occupa_id|T00", "education|educate_id|T1", "clinic|clinic_id|T0100", "icd10|code|TJ00", "drug24|didstd|T100", "icd9|code|T9900"}
         For Each r In rows.Select(Function(x) x.Split("|"c))
             Scalar("insert ignore into " & r(0) & "(" & r(1) & ") values(@p0)", r(2))
         Next
