@@ -17,9 +17,6 @@ Public Class AnalysisTests
             {"DIAG.TXT", String.Join(vbCrLf, {DiagHeader, Diag("1", "1", "20140105", "TJ00"), Diag("1", "3", "20140105", "QQQ")})}})
     End Function
 
-    Private Shared Function Grid(g As DataGridView, Optional col As Integer = -1) As String()
-        Return g.Rows.Cast(Of DataGridViewRow).Select(Function(r) If(col < 0, String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value)), CStr(r.Cells(col).Value))).ToArray()
-    End Function
 
     <Fact>
     Public Sub Results_ReopenAnalysis_FiltersAndErrors_ThenDelete()

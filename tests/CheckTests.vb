@@ -40,9 +40,8 @@ Public Class CheckTests
                 Assert.Equal({"", "ANC06,ANC07"}, {codes("anc", "1", "1"), codes("anc", "2", "5")})
                 Assert.Equal(0L, Scalar("select count(*) from error_service e where e.filename=@p0 and e.err_code not in (select err_code from error_code)", zipName))
 
-                Dim grid = Function(g As DataGridView) g.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))).ToArray()
-                Assert.Equal({"PERSON.TXT 4 2 2 50.00", "OP    7 1 6 14.29", "ANC.TXT 2 1 1 50.00"}, grid(Forms.frmAnalysis.DataGridView1))
-                Assert.Equal({"REFER 1 0 1 0.00", "DIAG.TXT 2 1 1 50.00"}, grid(Forms.frmAnalysis.DataGridView2))
+                Assert.Equal({"PERSON.TXT 4 2 2 50.00", "OP    7 1 6 14.29", "ANC.TXT 2 1 1 50.00"}, Grid(Forms.frmAnalysis.DataGridView1))
+                Assert.Equal({"REFER 1 0 1 0.00", "DIAG.TXT 2 1 1 50.00"}, Grid(Forms.frmAnalysis.DataGridView2))
             Finally
                 DeleteImport(zipName)
                 DeleteImport("F21_10999_20130101000000.zip")

@@ -12,27 +12,21 @@ Public Class StoreExportTests
     ''' </summary>
     Private Shared ReadOnly Persons As String() = Enumerable.Range(1, 12).Select(Function(i) Person(CStr(i), If(i = 11, "3100000000013", GoodCid), "2", "19800101", nation:=If(i = 12, "XXX", "T99"))).ToArray()
 
-    Private Shared Function PassingZip(stamp As String) As String
-        Return MakeZip(Unit, stamp, New Dictionary(Of String, String) From {
-            {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader}.Concat(Persons))},
-            {"ANC.TXT", AncHeader & vbCrLf & Anc("1", "1", "20140105")}})
-    End Function
-
     ''' <summary>
-    ''' The passing zip with a visit of PERSON 1 listed twice in SERVICE, no referral, and a
-    ''' diagnosis, a drug and a procedure of that visit; every one passes.
+    ''' With visits, a visit of PERSON 1 is listed twice in SERVICE, with no referral, and has a
+    ''' diagnosis, a drug and a procedure; every one passes.
     ''' </summary>
-    Private Shared Function PassingZipWithVisits(stamp As String) As String
-        Dim zip = PassingZip(stamp)
-        Dim name = Path.GetFileNameWithoutExtension(zip) & "/"
-        Using z = ZipFile.Read(zip)
-            z.AddEntry(name & "SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader, Service("1", "1", "20140105"), Service("1", "1", "20140105")}), Text.Encoding.GetEncoding(874))
-            z.AddEntry(name & "DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00"), Text.Encoding.GetEncoding(874))
-            z.AddEntry(name & "DRUG.TXT", DrugHeader & vbCrLf & Drug("T100"), Text.Encoding.GetEncoding(874))
-            z.AddEntry(name & "PROCED.TXT", ProcedHeader & vbCrLf & String.Join("|", {Unit, "1", "1", "20140105", "T9900", "100", "20140101120000", "T0100", "1", GoodCid}), Text.Encoding.GetEncoding(874))
-            z.Save()
-        End Using
-        Return zip
+    Private Shared Function PassingZip(stamp As String, Optional visits As Boolean = False) As String
+        Dim files As New Dictionary(Of String, String) From {
+            {"PERSON.TXT", String.Join(vbCrLf, {PersonHeader}.Concat(Persons))},
+            {"ANC.TXT", AncHeader & vbCrLf & Anc("1", "1", "20140105")}}
+        If visits Then
+            files.Add("SERVICE.TXT", String.Join(vbCrLf, {ServiceHeader, Service("1", "1", "20140105"), Service("1", "1", "20140105")}))
+            files.Add("DIAG.TXT", DiagHeader & vbCrLf & Diag("1", "1", "20140105", "TJ00"))
+            files.Add("DRUG.TXT", DrugHeader & vbCrLf & Drug("T100"))
+            files.Add("PROCED.TXT", ProcedHeader & vbCrLf & String.Join("|", {Unit, "1", "1", "20140105", "T9900", "100", "20140101120000", "T0100", "1", GoodCid}))
+        End If
+        Return MakeZip(Unit, stamp, files)
     End Function
 
     Private Shared Function Drug(didstd As String) As String
@@ -59,11 +53,10 @@ Public Class StoreExportTests
 
     <Fact>
     Public Sub Store_CopiesPassedAndCidOnlyRecordsToAllTables_EachDrugAndProcedureOnce_RecordsTheZipInFileRec()
-        Dim zip = PassingZipWithVisits("20140303120000")
+        Dim zip = PassingZip("20140303120000", visits:=True)
         Checked(zip, Sub(zipName)
                          Dim analysis = Forms.frmAnalysis
-                         Assert.Equal({"REFER 0 0 0 100.00", "DIAG.TXT 1 1 0 100.00", "DRUG.TXT 1 1 0 100.00", "PROCED.TXT 1 1 0 100.00"},
-                                      analysis.DataGridView2.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
+                         Assert.Equal({"REFER 0 0 0 100.00", "DIAG.TXT 1 1 0 100.00", "DRUG.TXT 1 1 0 100.00", "PROCED.TXT 1 1 0 100.00"}, Grid(analysis.DataGridView2))
                          Assert.True(analysis.btnUpdatePerson.Enabled)
                          Dim enabledWhileStoring As New List(Of Boolean)
                          AddHandler analysis.Label4.TextChanged, Sub() enabledWhileStoring.Add(analysis.btnUpdatePerson.Enabled)
@@ -101,7 +94,7 @@ Public Class StoreExportTests
 
     <Fact>
     Public Sub Export_ZipsOneTxtPerTypeWithItsHeaderAndOnlyThePassedRecords_NothingWhenCancelled()
-        Dim zip = PassingZipWithVisits("20140303120001")
+        Dim zip = PassingZip("20140303120001", visits:=True)
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Checked(zip, Sub(zipName)
                          Try
