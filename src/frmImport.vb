@@ -1,6 +1,5 @@
 Imports WindowsApplication1.ModuleImport
 Imports WindowsApplication1.Module1
-Imports WindowsApplication1.Utilities
 Imports MySql.Data.MySqlClient
 Imports System.IO
 Imports Ionic.Zip
