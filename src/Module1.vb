@@ -174,8 +174,7 @@ Module Module1
             cnt = DateAdd(DateInterval.Year, -1, cnt)
             ageYear = ageYear - 1
         End If
-        CalAge = CType(ageYear, Integer)
-        Return CalAge
+        Return ageYear
     End Function
     Public Function TestConnectMysql() As Boolean
         Try

@@ -578,7 +578,7 @@ Partial Public Class frmAnalysis
             zip1.Save(sPath & "\" & Mid(File_check, 1, 10) & DateProcess & ".zip")
         Finally
             If (Not zip1 Is Nothing) Then
-                DirectCast(zip1, IDisposable).Dispose()
+                zip1.Dispose()
             End If
         End Try
         ' The folder is deleted only once Save has returned. If Save throws, the exception leaves
