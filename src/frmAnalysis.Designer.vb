@@ -32,8 +32,8 @@ Partial Class frmAnalysis
         Me.rbnTrue = New System.Windows.Forms.RadioButton()
         Me.rbnAll = New System.Windows.Forms.RadioButton()
         Me.rbnCID = New System.Windows.Forms.RadioButton()
-        Me.btnUpdatePerson = New System.Windows.Forms.Button()
-        Me.btnUpdateChronic = New System.Windows.Forms.Button()
+        Me.btnStore = New System.Windows.Forms.Button()
+        Me.btnExportZip = New System.Windows.Forms.Button()
         Me.btnXML = New System.Windows.Forms.Button()
         Me.btnReport = New System.Windows.Forms.Button()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -184,29 +184,29 @@ Partial Class frmAnalysis
         Me.rbnCID.Text = "ข้อมูลที่ติด Error เลข CID"
         Me.rbnCID.UseVisualStyleBackColor = True
         '
-        'btnUpdatePerson
+        'btnStore
         '
-        Me.btnUpdatePerson.Enabled = False
-        Me.btnUpdatePerson.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
-        Me.btnUpdatePerson.ForeColor = System.Drawing.Color.Black
-        Me.btnUpdatePerson.Location = New System.Drawing.Point(520, 14)
-        Me.btnUpdatePerson.Name = "btnUpdatePerson"
-        Me.btnUpdatePerson.Size = New System.Drawing.Size(150, 34)
-        Me.btnUpdatePerson.TabIndex = 6
-        Me.btnUpdatePerson.Text = "จัดเก็บข้อมูลที่ผ่าน"
-        Me.btnUpdatePerson.UseVisualStyleBackColor = True
+        Me.btnStore.Enabled = False
+        Me.btnStore.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
+        Me.btnStore.ForeColor = System.Drawing.Color.Black
+        Me.btnStore.Location = New System.Drawing.Point(520, 14)
+        Me.btnStore.Name = "btnStore"
+        Me.btnStore.Size = New System.Drawing.Size(150, 34)
+        Me.btnStore.TabIndex = 6
+        Me.btnStore.Text = "จัดเก็บข้อมูลที่ผ่าน"
+        Me.btnStore.UseVisualStyleBackColor = True
         '
-        'btnUpdateChronic
+        'btnExportZip
         '
-        Me.btnUpdateChronic.Enabled = False
-        Me.btnUpdateChronic.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
-        Me.btnUpdateChronic.ForeColor = System.Drawing.Color.Black
-        Me.btnUpdateChronic.Location = New System.Drawing.Point(520, 54)
-        Me.btnUpdateChronic.Name = "btnUpdateChronic"
-        Me.btnUpdateChronic.Size = New System.Drawing.Size(150, 34)
-        Me.btnUpdateChronic.TabIndex = 7
-        Me.btnUpdateChronic.Text = "ส่งออกข้อมูลที่ผ่าน (zip)"
-        Me.btnUpdateChronic.UseVisualStyleBackColor = True
+        Me.btnExportZip.Enabled = False
+        Me.btnExportZip.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(222, Byte))
+        Me.btnExportZip.ForeColor = System.Drawing.Color.Black
+        Me.btnExportZip.Location = New System.Drawing.Point(520, 54)
+        Me.btnExportZip.Name = "btnExportZip"
+        Me.btnExportZip.Size = New System.Drawing.Size(150, 34)
+        Me.btnExportZip.TabIndex = 7
+        Me.btnExportZip.Text = "ส่งออกข้อมูลที่ผ่าน (zip)"
+        Me.btnExportZip.UseVisualStyleBackColor = True
         '
         'btnXML
         '
@@ -348,8 +348,8 @@ Partial Class frmAnalysis
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.btnReport)
         Me.Controls.Add(Me.btnXML)
-        Me.Controls.Add(Me.btnUpdateChronic)
-        Me.Controls.Add(Me.btnUpdatePerson)
+        Me.Controls.Add(Me.btnExportZip)
+        Me.Controls.Add(Me.btnStore)
         Me.Controls.Add(Me.rbnCID)
         Me.Controls.Add(Me.rbnAll)
         Me.Controls.Add(Me.rbnTrue)

@@ -12,7 +12,7 @@ Partial Public Class frmAnalysis
     ''' staging tables, and leaves out rows that have errors. The files are zipped into a single
     ''' archive next to a temporary folder, and the folder is then removed.
     ''' </summary>
-    Private Sub btnUpdateChronic_Click(sender As System.Object, e As System.EventArgs) Handles btnUpdateChronic.Click
+    Private Sub btnExportZip_Click(sender As System.Object, e As System.EventArgs) Handles btnExportZip.Click
 
         Dim dialog = New FolderBrowserDialog
         ' A cancelled or closed dialog exports nothing. Every output path and the final zip

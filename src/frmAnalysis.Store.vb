@@ -8,7 +8,7 @@ Partial Public Class frmAnalysis
     ''' records the run in file_rec. Everything runs on the UI thread, so progress is only visible
     ''' through the Refresh and DoEvents calls below.
     ''' </summary>
-    Private Sub btnUpdatePerson_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdatePerson.Click
+    Private Sub btnStore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStore.Click
 
         Dim uptime As Date
 
@@ -26,7 +26,7 @@ Partial Public Class frmAnalysis
         ProgressBar1.Visible = True
         Label4.Visible = True
         ' The button is off while the copy runs, so a click let in by DoEvents starts no second copy.
-        btnUpdatePerson.Enabled = False
+        btnStore.Enabled = False
 
         ' Every insert runs on conn1 inside this transaction, committed after file_rec, so a
         ' failure partway stores nothing of this run and a retry copies each record once.
@@ -1319,9 +1319,9 @@ Partial Public Class frmAnalysis
 
         ' The button stays disabled after a complete run. A failure in any section, which stores
         ' nothing, enables it again for a retry.
-        btnUpdatePerson.Enabled = False
+        btnStore.Enabled = False
         Catch
-            btnUpdatePerson.Enabled = True
+            btnStore.Enabled = True
             Throw
         Finally
         ' A reader left open on conn by an exception is closed, so conn serves later commands.

@@ -8,8 +8,8 @@ Partial Public Class frmAnalysis
     Friend WithEvents rbnTrue As System.Windows.Forms.RadioButton
     Friend WithEvents rbnAll As System.Windows.Forms.RadioButton
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents btnUpdatePerson As System.Windows.Forms.Button
-    Friend WithEvents btnUpdateChronic As System.Windows.Forms.Button
+    Friend WithEvents btnStore As System.Windows.Forms.Button
+    Friend WithEvents btnExportZip As System.Windows.Forms.Button
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
@@ -210,8 +210,8 @@ Partial Public Class frmAnalysis
         ' above 90: rates of 95 and 88 average 91.5 and unlock the buttons, while exactly 90 does
         ' not.
         If all_per / numDiv > 90 Then
-            btnUpdateChronic.Enabled = True
-            btnUpdatePerson.Enabled = True
+            btnExportZip.Enabled = True
+            btnStore.Enabled = True
         End If
         ShowDataGridTable(FirstTable)
     End Sub

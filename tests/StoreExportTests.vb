@@ -57,17 +57,17 @@ Public Class StoreExportTests
         Checked(zip, Sub(zipName)
                          Dim analysis = Forms.frmAnalysis
                          Assert.Equal({"REFER 0 0 0 100.00", "DIAG.TXT 1 1 0 100.00", "DRUG.TXT 1 1 0 100.00", "PROCED.TXT 1 1 0 100.00"}, Grid(analysis.DataGridView2))
-                         Assert.True(analysis.btnUpdatePerson.Enabled)
+                         Assert.True(analysis.btnStore.Enabled)
                          Dim enabledWhileStoring As New List(Of Boolean)
-                         AddHandler analysis.Label4.TextChanged, Sub() enabledWhileStoring.Add(analysis.btnUpdatePerson.Enabled)
-                         InCulture("en-US", Sub() analysis.btnUpdatePerson.PerformClick())
+                         AddHandler analysis.Label4.TextChanged, Sub() enabledWhileStoring.Add(analysis.btnStore.Enabled)
+                         InCulture("en-US", Sub() analysis.btnStore.PerformClick())
                          Assert.DoesNotContain(True, enabledWhileStoring)
                          Assert.Equal(Enumerable.Range(1, 11).Select(Function(i) CStr(i)), Query("select pid from all_person where filename=@p0 order by pid+0", zipName))
                          Assert.Equal({"1"}, Query("select pid from all_anc where filename=@p0", zipName))
                          Assert.Equal({"สมชาย ใจดี"}, Query("select distinct concat(fname,' ',lname) from all_person where filename=@p0", zipName))
                          Assert.Equal({2L, 1L, 1L}, {"service", "drug", "proced"}.Select(Function(t) Scalar("select count(*) from all_" & t & " where filename=@p0", zipName)))
                          Assert.InRange(Date.Parse(CStr(Scalar("select date_create from file_rec where file_name=@p0", zipName)), New Globalization.CultureInfo("en-US")), Now.AddMinutes(-2), Now)
-                         Assert.False(analysis.btnUpdatePerson.Enabled)
+                         Assert.False(analysis.btnStore.Enabled)
                      End Sub)
     End Sub
 
@@ -79,15 +79,15 @@ Public Class StoreExportTests
                          Dim persons = Function() Scalar("select count(*) from all_person where filename=@p0", zipName)
                          Scalar("rename table all_anc to all_anc_away")
                          Try
-                             Assert.ThrowsAny(Of Exception)(Sub() analysis.btnUpdatePerson.PerformClick())
+                             Assert.ThrowsAny(Of Exception)(Sub() analysis.btnStore.PerformClick())
                          Finally
                              Scalar("rename table all_anc_away to all_anc")
                          End Try
                          Assert.Equal(0L, persons())
                          Assert.Equal(1L, New MySql.Data.MySqlClient.MySqlCommand("select 1", Module1.conn).ExecuteScalar())
                          Assert.False(analysis.Panel1.Visible)
-                         Assert.True(analysis.btnUpdatePerson.Enabled)
-                         analysis.btnUpdatePerson.PerformClick()
+                         Assert.True(analysis.btnStore.Enabled)
+                         analysis.btnStore.PerformClick()
                          Assert.Equal(11L, persons())
                      End Sub)
     End Sub
@@ -99,10 +99,10 @@ Public Class StoreExportTests
         Checked(zip, Sub(zipName)
                          Try
                              Using cancel As New DialogAnswerer(folder:="")
-                                 Forms.frmAnalysis.btnUpdateChronic.PerformClick()
+                                 Forms.frmAnalysis.btnExportZip.PerformClick()
                                  Assert.Equal({""}, cancel.Seen)
                              End Using
-                             Dim made = ExportTo(Forms.frmAnalysis.btnUpdateChronic, folder).Single()
+                             Dim made = ExportTo(Forms.frmAnalysis.btnExportZip, folder).Single()
                              Dim name = Path.GetFileNameWithoutExtension(made)
                              Assert.Matches("^F21_10999_\d{14}\.zip$", Path.GetFileName(made))
                              Dim files = Entries(made)
