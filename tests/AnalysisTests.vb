@@ -17,7 +17,6 @@ Public Class AnalysisTests
             {"DIAG.TXT", String.Join(vbCrLf, {DiagHeader, Diag("1", "1", "20140105", "TJ00"), Diag("1", "3", "20140105", "QQQ")})}})
     End Function
 
-
     <Fact>
     Public Sub Results_ReopenAnalysis_FiltersAndErrors_ThenDelete()
         Dim zip = CheckedZip("20140303120001")

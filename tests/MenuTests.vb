@@ -17,10 +17,6 @@ Public Class MenuTests
         tick.Start()
     End Sub
 
-    Private Shared Function Rows(g As DataGridView) As String()
-        Return g.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))).ToArray()
-    End Function
-
     <Fact>
     Public Sub ServiceUnit_ShowsHospitalAndProvince_SaveWritesSetup_UnknownRefused_ImportAsksFirst_AboutShowsIt()
         Dim kept = Query("select concat_ws('|',hmain,hname,province_id,province_name,nhso_zone) from setup where id=1")(0).Split("|"c)
@@ -82,14 +78,14 @@ Public Class MenuTests
                 Dim item = DirectCast(Forms.frmMain.ตารางทเกยวของToolStripMenuItem.DropDownItems(it(0) & "ToolStripMenuItem"), ToolStripMenuItem)
                 item.PerformClick()
                 Dim f = Forms.frmImportLookup
-                Dim listed = Rows(f.DataGridView1).Select(Function(r) String.Join("|", r.Split("|"c).Take(2))).ToArray()
+                Dim listed = Grid(f.DataGridView1, sep:="|").Select(Function(r) String.Join("|", r.Split("|"c).Take(2))).ToArray()
                 Assert.Equal(Scalar("select count(*) from " & it(1)), CLng(listed.Length))
                 Assert.Contains("T9A2|ทดสอบสอง", listed)
                 Dim search = Function(text As String)
                                  f.btnFind.PerformClick()
                                  f.txtSearch.Text = text
                                  f.btnSearch.PerformClick()
-                                 Return Rows(f.DataGridView1).Select(Function(r) r.Split("|"c)(0)).ToArray()
+                                 Return Grid(f.DataGridView1, sep:="|").Select(Function(r) r.Split("|"c)(0)).ToArray()
                              End Function
                 Assert.Equal({"T9A1"}, search("T9A1"))
                 Assert.Equal(If(it(3).EndsWith("*"), New String() {}, {"T9A2"}), search("ทดสอบสอง"))
@@ -123,7 +119,7 @@ Public Class MenuTests
             ImportLookup("ICD9", "code|desc_r|validcode", "T9B1|ใหม่|1", "T9B2|สอง|0")
             Dim f = Forms.frmImportLookup
             Assert.Equal({"T9B1|ใหม่|1", "T9B2|สอง|0"}, Query("select concat_ws('|',code,desc_r,validcode) from icd9 where code like 'T9B%' order by code"))
-            Assert.Equal({"T9B1|ใหม่|1", "T9B2|สอง|0"}, Rows(f.DataGridView1).Where(Function(r) r.StartsWith("T9B")))
+            Assert.Equal({"T9B1|ใหม่|1", "T9B2|สอง|0"}, Grid(f.DataGridView1, sep:="|").Where(Function(r) r.StartsWith("T9B")))
             Assert.Equal("จำนวนข้อมูล " & Format(Scalar("select count(*) from icd9"), "###,###,##0") & " รายการ", f.Label1.Text)
         Finally
             Scalar("delete from icd9 where code like 'T9B%'")
@@ -150,17 +146,17 @@ Public Class MenuTests
             OpenMain()
             Dim listed As String() = Nothing, detail As String() = Nothing, after As String() = Nothing
             OnModal(Of frmListImport)(Sub(f)
-                                          listed = Rows(f.DataGridView1)
+                                          listed = Grid(f.DataGridView1, sep:="|")
                                           f.DataGridView1.CurrentCell = f.DataGridView1.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(1).Value = zipName).Cells(1)
                                           OnModal(Of frmListDetail)(Sub(d)
-                                                                        detail = Rows(d.DataGridView1)
+                                                                        detail = Grid(d.DataGridView1, sep:="|")
                                                                         d.Close()
                                                                     End Sub)
                                           f.btnCheck.PerformClick()
                                           Using New DialogAnswerer("Yes")
                                               f.btnDel.PerformClick()
                                           End Using
-                                          after = Rows(f.DataGridView1)
+                                          after = Grid(f.DataGridView1, sep:="|")
                                           f.Close()
                                       End Sub)
             Forms.frmMain.จดการขอมลนำเขาToolStripMenuItem.PerformClick()

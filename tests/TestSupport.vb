@@ -189,9 +189,9 @@ Public MustInherit Class ProgramTest
         Return String.Join("|", {Unit, pid, seq, dateServ, Unit, "1", "1", "20", "1", "20140101120000", GoodCid})
     End Function
 
-    ''' <summary>Each row of g as its cells joined by spaces, or only its cell col.</summary>
-    Protected Shared Function Grid(g As DataGridView, Optional col As Integer = -1) As String()
-        Return g.Rows.Cast(Of DataGridViewRow).Select(Function(r) If(col < 0, String.Join(" ", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value)), CStr(r.Cells(col).Value))).ToArray()
+    ''' <summary>Each row of g as its cells joined by sep, or only its cell col.</summary>
+    Protected Shared Function Grid(g As DataGridView, Optional col As Integer = -1, Optional sep As String = " ") As String()
+        Return g.Rows.Cast(Of DataGridViewRow).Select(Function(r) If(col < 0, String.Join(sep, r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value)), CStr(r.Cells(col).Value))).ToArray()
     End Function
 
     ''' <summary>Runs body with culture as the machine's culture.</summary>
